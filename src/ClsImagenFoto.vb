@@ -758,7 +758,7 @@ Public Class ClsImagenFoto : Inherits ClsMain
                 AbrirBarraProgreso(lst.Count)
                 ' On failure, the web service copies of the files loaded so far are removed,
                 ' because the rollback only undoes the database rows.
-                For Each foto In lst
+                For Each foto As foto In lst
                     If usaWSFotos Then
                         ClsFoto.EliminarWsFoto(foto)
                     End If

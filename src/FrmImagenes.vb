@@ -1202,7 +1202,7 @@ Public Class FrmImagenes
     End Sub
 
     Private Sub PDFVIEWERToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles btnVerPdf.Click
-
-
+        Dim frmPdf As New FrmPdfViewer(getFotosSeleccionadas().FindAll(Function(x) x.id > 0))
+        frmPdf.Show()
     End Sub
 End Class

@@ -4,7 +4,7 @@ Imports modStock
 
 Public Class FrmImportacionMasivaPDF
     Inherits Form
-    Dim Cls As New ClsImagenProducto
+    Dim Cls As New ClsImagenFoto
     Private tipoCar As String = "DOCUMENTO CLIENTE"
     Private Sub btnImportacionMasiva_Click(sender As Object, e As EventArgs) Handles btnImportacionMasiva.Click
         Dim obtenerImportacionMasiva = Cls.importarMasivamenteDocumentacionCliente()
