@@ -356,11 +356,11 @@ Public Class ClsCaracteristica
     Private Sub cbx_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' A fresh CancelEventArgs is passed, so Cancel is discarded here. Only the error icon and
         ' OcurrioError take effect.
-        cbx_Validating(sender, New ComponentModel.CancelEventArgs())
+        cbx_Validating(sender, New System.ComponentModel.CancelEventArgs())
     End Sub
 
     Private Sub cbxCampo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        cbxCampo_Validating(sender, New ComponentModel.CancelEventArgs())
+        cbxCampo_Validating(sender, New System.ComponentModel.CancelEventArgs())
     End Sub
 
     Private Sub MostrarAdicionales(ByVal sender As Object, ByVal e As System.EventArgs)
