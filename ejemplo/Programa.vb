@@ -1,0 +1,61 @@
+Imports modEntities
+Imports modImagenes
+
+''' <summary>
+''' The example does the host program's part: it opens the session (connection from
+''' MODIMAGENES_DB, the sample administrator as user), loads the owner named on the command line
+''' and shows the module's screen for it.
+''' </summary>
+Module Programa
+    Private Const Uso As String = "Uso: Ejemplo producto ID | rubro ID | entidad ID | tramite ID | orden ID | caracteristicas | importacion | importar-imagenes | captura | firma | plantilla FOTO LINEA"
+
+    <STAThread>
+    Sub Main(args As String())
+        Application.EnableVisualStyles()
+        If args.Length = 0 Then
+            Console.WriteLine(Uso)
+            Return
+        End If
+        ClsVariablesSesion.Instancia.Usuario = "admin"
+        Dim id = If(args.Length > 1, CInt(args(1)), 0)
+        Select Case args(0).ToLower
+            Case "producto"
+                Dim frm As New FrmImagenes(False, True, "IMAGEN.", True, True, True, True)
+                frm.CargarImagenes(Cargar(New producto, id))
+                Application.Run(frm)
+            Case "rubro"
+                Dim frm As New FrmImagenes(False, True, "IMAGEN.", True)
+                frm.CargarImagenes(Cargar(New rubro, id))
+                Application.Run(frm)
+            Case "entidad"
+                Application.Run(New FrmImagenesEntidadAdm(Cargar(New entidad, id), "DOCUMENTO CLIENTE", True, True))
+            Case "tramite"
+                Application.Run(New FrmImagenesTramiteAdm(Cargar(New tramite, id), True))
+            Case "orden"
+                Application.Run(New FrmImagenesOrden(Cargar(New orden, id), False, True, "ORDEN.CARACTERISTICA", True, True))
+            Case "caracteristicas"
+                Application.Run(New FrmCaracteristica(False, "ORDEN, COLOR, IMAGEN, RECORDATORIO, DETALLE, CAMPOS, GRUPO, AUTORIZACION", "", "", ""))
+            Case "importacion"
+                Application.Run(New FrmImportacionMasivaPDF)
+            Case "importar-imagenes"
+                Dim lst = New ClsImagenFoto().ImportarMasivamente()
+                Console.WriteLine("Fotos importadas: " & If(lst Is Nothing, 0, lst.Count))
+            Case "captura"
+                Application.Run(New FrmCapturaImagenes)
+            Case "firma"
+                Dim frm As New FrmFirmaDigital
+                If frm.ShowDialog = DialogResult.OK Then Console.WriteLine("Firma de " & frm.aclaracion)
+            Case "plantilla"
+                Dim linea = Cargar(New salutacion_linea, CInt(args(2)))
+                Application.Run(New FrmImgEdit(Cargar(New foto, id), True, linea))
+            Case Else
+                Console.WriteLine(Uso)
+        End Select
+    End Sub
+
+    Private Function Cargar(Of T As ClsTabla)(obj As T, id As Integer) As T
+        obj.id = id
+        obj.Refresh()
+        Return obj
+    End Function
+End Module
