@@ -130,12 +130,11 @@ Public Class caracteristica : Inherits ClsTabla
 
 #Region "Grupos, color e imagen"
     ''' <summary>"0" (no group) and the groups in use, as FuncUtiles.datoCadena.</summary>
-    Public ReadOnly Property vGrupos As List(Of Object)
+    Public ReadOnly Property vGrupos As List(Of modFunciones.FuncUtiles.datoCadena)
         Get
-            Dim t = Type.GetType("modFunciones.FuncUtiles+datoCadena, modFunciones", True)
             Dim grupos = ClsEnumerados.Instancia.lstCaracteristica.Select(Function(c) c.grupo).Where(Function(g) Not String.IsNullOrWhiteSpace(g)).Distinct.OrderBy(Function(g) g).ToList
-            Dim lst As New List(Of Object) From {Activator.CreateInstance(t, "0", "(Sin grupo)")}
-            lst.AddRange(grupos.Select(Function(g, i) Activator.CreateInstance(t, CStr(i + 1), g)))
+            Dim lst As New List(Of modFunciones.FuncUtiles.datoCadena) From {New modFunciones.FuncUtiles.datoCadena("0", "(Sin grupo)")}
+            lst.AddRange(grupos.Select(Function(g, i) New modFunciones.FuncUtiles.datoCadena(CStr(i + 1), g)))
             Return lst
         End Get
     End Property

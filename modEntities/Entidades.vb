@@ -196,14 +196,13 @@ Public Class salutacion_linea : Inherits ClsTabla
     ''' The variables a template of this category may show (FuncUtiles.datoCadena: id = property of
     ''' the client, valor = its name), from the parameter VARIABLES SALUTACION + category.
     ''' </summary>
-    Public Shared Function lstVariables(categoria As String) As List(Of Object)
+    Public Shared Function lstVariables(categoria As String) As List(Of modFunciones.FuncUtiles.datoCadena)
         Dim txt = parametro.GetValor("VARIABLES SALUTACION " & categoria.Trim.ToUpper, "AyN=NOMBRE Y APELLIDO|nombre=NOMBRE|apellido=APELLIDO|nro_documento=DOCUMENTO",
                                      "Variables de las plantillas de la categoría: propiedad=nombre, separadas por ""|"".", ClsEnumerados.Acceso.Administrador, "SALUTACIONES")
-        Dim t = Type.GetType("modFunciones.FuncUtiles+datoCadena, modFunciones", True)
-        Return txt.Split("|"c).Where(Function(x) x.Contains("=")).Select(Function(x) Activator.CreateInstance(t, x.Split("="c)(0).Trim, x.Split("="c)(1).Trim)).ToList
+        Return txt.Split("|"c).Where(Function(x) x.Contains("=")).Select(Function(x) New modFunciones.FuncUtiles.datoCadena(x.Split("="c)(0).Trim, x.Split("="c)(1).Trim)).ToList
     End Function
 
-    Public ReadOnly Property lstVariablesCategoria As List(Of Object)
+    Public ReadOnly Property lstVariablesCategoria As List(Of modFunciones.FuncUtiles.datoCadena)
         Get
             Return lstVariables(Salutacion.Salutacion_categoria)
         End Get
