@@ -44,6 +44,7 @@ Public Class ClsImagenFoto : Inherits ClsMain
             Dim lstCar = OpcImg.getLstCaracteristicas
             For Each car In lstCar
                 CargarCaracteristicaAFoto(fot, car, False)
+            Next
                 If guardar Then
                     Dim flag As Boolean = False
                     IniciarTrn()
@@ -57,7 +58,6 @@ Public Class ClsImagenFoto : Inherits ClsMain
                     End Try
                     Return flag
                 End If
-            Next
             Return True
         Else
             Return False
