@@ -544,7 +544,8 @@ Public Class FrmCaracteristica
         CargarCaracteristica()
 
         If pnlCtrlgrupo.Visible Then
-            cbxCaracteristicaRelacionada.SelectedValue = Cls.Caracteristica.caracteristica_relacionada_id
+            ' The related list excludes the row itself, so it is rebuilt for the selected row.
+            CargarCaracteristicaRelacionada(False)
             If String.IsNullOrWhiteSpace(Cls.Caracteristica.grupo) Then
                 cbxGrupo.SelectedValue = "0"
             Else

@@ -101,10 +101,15 @@ Public Class FrmCaracteristicasDinam
         MessageBox.Show(mensaje)
     End Sub
 
+    Private validandoTab As Boolean
     Private Sub tbcCaracteristicas_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbcCaracteristicas.Validating
         ' Brings the tab to the front so the field that failed validation is visible.
+        ' ValidateChildren validates this tab control too; the nested call returns at once.
+        If validandoTab Then Return
+        validandoTab = True
         If ValidateChildren() = False Then
             DirectCast(tbpCaracteristicas.Parent, TabControl).SelectedTab = tbpCaracteristicas
         End If
+        validandoTab = False
     End Sub
 End Class
