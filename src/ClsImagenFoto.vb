@@ -1334,11 +1334,11 @@ Public Class ClsImagenFoto : Inherits ClsMain
                         If Not img Is Nothing Then
                             ' Images are re-encoded as JPEG under their stored name, whatever its
                             ' extension. A later file with the same name replaces an earlier one.
-                            img.Save(dir & "\" & f.getAdicional("NOMBRE"), System.Drawing.Imaging.ImageFormat.Jpeg)
+                            img.Save(Path.Combine(dir, f.getAdicional("NOMBRE")), System.Drawing.Imaging.ImageFormat.Jpeg)
                             cantImgYaExis += 1
                         End If
                     Else
-                        Using leer = File.Create(dir & "\" & f.getAdicional("NOMBRE"))
+                        Using leer = File.Create(Path.Combine(dir, f.getAdicional("NOMBRE")))
                             leer.Write(f.fotoReal, 0, f.fotoReal.Length)
                         End Using
                         cantImgYaExis += 1
@@ -1371,6 +1371,7 @@ Public Class ClsImagenFoto : Inherits ClsMain
             Else
                 Dim NombreArchivoZip As String = $"Imagenes_{dtpFecha.Year}{dtpFecha.Month}{dtpFecha.Day}_{dtpFecha.Hour}{dtpFecha.Minute}.zip"
                 Dim ArchivoTemp As String = System.IO.Path.Combine(System.IO.Path.GetTempPath, $"{NombreArchivoZip}")
+                System.IO.File.Delete(ArchivoTemp)
                 Using memoriaTemp = IO.Compression.ZipFile.Open(ArchivoTemp, IO.Compression.ZipArchiveMode.Create)
                     For Each varFoto In lstF
                         Using archTemp As Stream = memoriaTemp.CreateEntry(varFoto.getAdicional("NOMBRE")).Open

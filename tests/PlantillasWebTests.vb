@@ -1,0 +1,193 @@
+Imports System.IO
+Imports Newtonsoft.Json
+
+Public Class PlantillasWebTests
+
+    ''' <summary>A greeting of category CUMPLE with its variables, sent to the client PEREZ ANA.</summary>
+    Private Function Saludo() As salutacion_linea
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New entidad With {.apellido = "PEREZ", .nombre = "ANA", .nro_documento = "123"}
+        cli.Insert(conn, Nothing)
+        Dim s As New salutacion With {.asunto = "Cumple", .Salutacion_categoria = "CUMPLE"}
+        s.Insert(conn, Nothing)
+        Dim sl As New salutacion_linea With {.salutacion_id = s.id, .cliente_id = cli.id}
+        sl.Insert(conn, Nothing)
+        Sql("INSERT INTO parametro (nombre, valor) VALUES (@p0, @p1)", "VARIABLES SALUTACION CUMPLE", "AyN=NOMBRE Y APELLIDO|nro_documento=DOCUMENTO")
+        Return sl
+    End Function
+
+    <Fact>
+    Public Sub EditorDePlantilla()
+        Preparar()
+        Dim sl = Saludo()
+        Dim f = T2Foto(0, "fondo.png", T2Png(600, 450, Color.White), 1, sl.salutacion_id)
+        Dim frm As New FrmImgEdit(f, True, sl)
+        frm.Show()
+        Esperar()
+        ' The variables of the greeting's category are offered; each one chosen becomes a label.
+        Dim agregar = CType(Campo(frm, "_btnAgregar"), ToolStripDropDownButton)
+        Assert.Equal({"NOMBRE Y APELLIDO", "DOCUMENTO"}, agregar.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+        agregar.DropDownItems(0).PerformClick()
+        agregar.DropDownItems(1).PerformClick()
+        Dim panel = CType(Campo(frm, "_spcTodo"), SplitContainer).Panel2
+        Dim lbl = panel.Controls.OfType(Of Label).Single(Function(l) l.Text = "NOMBRE Y APELLIDO")
+        Dim doc = panel.Controls.OfType(Of Label).Single(Function(l) l.Text = "DOCUMENTO")
+        ' Drag: the label follows the mouse from where it was grabbed.
+        Dim inicio = lbl.Location
+        Cursor.Position = New Point(300, 300)
+        Llamar(lbl, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Cursor.Position = New Point(340, 320)
+        Llamar(CType(Campo(frm, "_picImagen"), PictureBox), "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 50, 60, 0))
+        Llamar(lbl, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Assert.Equal(New Point(inicio.X + 40, inicio.Y + 20), lbl.Location)
+        ' The format bar now edits the grabbed label.
+        Dim barra = CType(Campo(frm, "_UcBarraFormato1"), UC_BarraFormato.UCBarraFormato)
+        Assert.True(barra.Enabled)
+        barra.chkNegrita.Checked = True
+        barra.cbxTamanio.SelectedItem = "14"
+        Using d As New Dialogos(Sub(c)
+                                    CType(Campo(c, "owner"), ColorDialog).Color = Color.Red
+                                    c.DialogResult = DialogResult.OK
+                                End Sub)
+            barra.btnColor.PerformClick()
+            Assert.Equal(0, d.Pendientes)
+        End Using
+        Assert.True(lbl.Font.Bold)
+        Assert.Equal(14.0F, lbl.Font.SizeInPoints)
+        Assert.Equal(Color.Red.ToArgb, lbl.ForeColor.ToArgb)
+        ' Align and remove from the label's own menu.
+        T2Menu(frm, "btnCentrar", "_cmtLbl", lbl).PerformClick()
+        Assert.Equal(ContentAlignment.BottomCenter, lbl.TextAlign)
+        T2Menu(frm, "btnQuitarLbl", "_cmtLbl", doc).PerformClick()
+        Assert.False(panel.Controls.Contains(doc))
+        ' Preview hides the labels (their text is drawn), a second click brings them back.
+        Dim preview = CType(Campo(frm, "_btnPreview"), ToolStripButton)
+        preview.PerformClick()
+        Assert.False(lbl.Visible OrElse panel.Controls.Contains(lbl))
+        preview.PerformClick()
+        Assert.True(lbl.Visible AndAlso panel.Controls.Contains(lbl))
+        Using d As New Dialogos(Sub(c)
+                                    Control(Of TextBox)(c, "txtValor").Text = "www.ejemplo.com"
+                                    Dialogos.Pulsar("btnAceptar")(c)
+                                End Sub)
+            CType(Campo(frm, "_btnUrl"), ToolStripButton).PerformClick()
+            Assert.Equal(0, d.Pendientes)
+        End Using
+        Assert.Equal("www.ejemplo.com", f.getAdicional("url_foto"))
+        CType(Campo(frm, "_btnGuardar"), ToolStripButton).PerformClick()
+        Assert.Equal(DialogResult.OK, frm.DialogResult)
+        Dim j = JsonConvert.DeserializeObject(Of List(Of jsonImg))(f.json).Single
+        Assert.Equal({"NOMBRE Y APELLIDO", CStr(lbl.Left + 4), CStr(lbl.Top + 1), "14", "True", "512", CStr(Color.Red.ToArgb)},
+                     {j.nombreVariable, CStr(j.x), CStr(j.y), CStr(j.font_size), CStr(j.font_bold), j.alienacion, CStr(j.font_color)})
+        ' Read-only preview: no tool bar, the client's values drawn instead of the labels.
+        Dim vista As New FrmImgEdit(f, False, sl)
+        vista.Show()
+        Esperar(300)
+        Assert.True(CType(Campo(vista, "_spcTodo"), SplitContainer).Panel1Collapsed)
+        Dim etiqueta = CType(Campo(vista, "cls"), ClsImgEdit).lstImageEdit.Single.lblTexto
+        Assert.Equal("PEREZ ANA", etiqueta.Text)
+        Assert.False(etiqueta.Visible)
+        CerrarFormularios()
+    End Sub
+
+    <Fact>
+    Public Sub PlantillaConLosDatosDelCliente()
+        Preparar()
+        Dim sl = Saludo()
+        Dim fondo = T2Png(300, 200, Color.White)
+        Dim f = T2Foto(0, "fondo.png", fondo, 1, sl.salutacion_id)
+        Dim familia = FontFamily.GenericSansSerif.Name
+        f.json = JsonConvert.SerializeObject({New jsonImg With {.x = 150, .y = 50, .nombreVariable = "NOMBRE Y APELLIDO", .font_size = 12, .fontfamily = familia,
+                                                                .font_bold = True, .font_color = Color.Red.ToArgb, .alienacion = CStr(CInt(ContentAlignment.BottomCenter))}})
+        Dim img = CType(New ClsImgEdit().getImagenSinVariables(f, sl), Bitmap)
+        ' The same picture with the client's value drawn centred on x, from y down.
+        Dim esperado = New Bitmap(Image.FromStream(New MemoryStream(fondo)))
+        Using g = Graphics.FromImage(esperado), fuente As New Font(familia, 12, FontStyle.Bold)
+            g.DrawString("PEREZ ANA", fuente, Brushes.Red, 150, 50, New StringFormat With {.Alignment = StringAlignment.Center})
+        End Using
+        Assert.Equal(esperado.Size, img.Size)
+        Dim distintos = 0, rojos = 0
+        For x = 0 To img.Width - 1
+            For y = 0 To img.Height - 1
+                If img.GetPixel(x, y) <> esperado.GetPixel(x, y) Then distintos += 1
+                If img.GetPixel(x, y).R > 200 AndAlso img.GetPixel(x, y).G < 80 Then rojos += 1
+            Next
+        Next
+        Assert.Equal(0, distintos)
+        Assert.True(rojos > 20)
+        ' A variable that is not of the greeting's category gives no picture.
+        f.json = f.json.Replace("NOMBRE Y APELLIDO", "EDAD")
+        Assert.Null(New ClsImgEdit().getImagenSinVariables(f, sl))
+    End Sub
+
+    <Fact>
+    Public Sub IconoDeRelleno()
+        Dim rojo = CType(ClsImgDinamica.getPlaceHolder(Color.Red, "A"), Bitmap)
+        Dim azul = CType(ClsImgDinamica.getPlaceHolder(Color.Blue, ""), Bitmap)
+        Assert.Equal(New Size(32, 32), rojo.Size)
+        ' The shape in the given colour, transparent around it, the letter in black.
+        Assert.Equal(Color.Red.ToArgb, rojo.GetPixel(5, 12).ToArgb)
+        Assert.Equal(Color.Blue.ToArgb, azul.GetPixel(5, 12).ToArgb)
+        Assert.Equal(0, rojo.GetPixel(28, 28).A)
+        Dim negros = Function(b As Bitmap) Enumerable.Range(0, 32 * 32).Count(Function(i) b.GetPixel(i Mod 32, i \ 32).ToArgb = Color.Black.ToArgb)
+        Assert.True(negros(rojo) > 5)
+        Assert.Equal(0, negros(azul))
+    End Sub
+
+    <Fact>
+    Public Sub FotosGuardadasEnElWebService()
+        Preparar()
+        Dim carpeta = CarpetaNueva()
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim puerto = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim exe = Path.Combine(RaizRepositorio, "stubs", "ServidorWeb", "bin", "Debug", "ServidorWeb.exe")
+        Dim srv = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {puerto} ""{carpeta}""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Try
+            For i = 1 To 100
+                Try
+                    Using c As New Net.Sockets.TcpClient("127.0.0.1", puerto)
+                    End Using
+                    Exit For
+                Catch ex As Net.Sockets.SocketException
+                    Threading.Thread.Sleep(100)
+                End Try
+            Next
+            Sql("INSERT INTO parametro (nombre, valor) VALUES ('USA WEBSERVICE FOTOS', '1'), ('URL WEBSERVICE FOTOS', @p0)", $"http://127.0.0.1:{puerto}/")
+            Dim p = T2Producto()
+            Dim frm As New FrmImagenes(False, True)
+            frm.CargarImagenes(p)
+            frm.Show()
+            ' Saved: the row keeps no bytes, the service has the picture and the file.
+            Using d As New Dialogos(Dialogos.Archivos(ImagenNueva(CarpetaNueva(), "w.png", 50, 20)), Dialogos.Cerrar(DialogResult.OK))
+                Control(Of Button)(frm, "btnImportar").PerformClick()
+                Assert.True(d.Pendientes = 1, String.Join(" / ", d.Vistos))
+            End Using
+            Dim id = CInt(Sql("SELECT id FROM foto WHERE producto_id = @p0", p.id))
+            Assert.True(CBool(Sql("SELECT foto IS NULL AND archivo IS NULL FROM foto WHERE id = @p0", id)))
+            Dim enWs = {"fotos", "archivos"}.Select(Function(x) Path.Combine(carpeta, x, id.ToString)).ToList
+            For Each arch In enWs
+                Using img = Image.FromFile(arch)
+                    Assert.Equal(New Size(50, 20), img.Size)
+                End Using
+            Next
+            ' Shown: the tile's picture was fetched back from the service.
+            Dim tile = Controles(frm).OfType(Of PictureBox).Single(Function(x) TypeOf x.Tag Is foto)
+            Assert.Equal(New Size(50, 20), tile.Image.Size)
+            ' Deleted: the row and both files are gone.
+            CType(Controles(frm).OfType(Of CheckBox).Single(Function(x) TypeOf x.Tag Is foto), CheckBox).Checked = True
+            Using d As New Dialogos(Dialogos.Cerrar(DialogResult.Yes), Dialogos.Cerrar(DialogResult.OK))
+                T2Menu(frm, "btnEliminarFoto").PerformClick()
+                Assert.Equal(0, d.Pendientes)
+            End Using
+            Assert.Equal(0L, CLng(Sql("SELECT count(*) FROM foto")))
+            Assert.False(enWs.Any(Function(x) File.Exists(x)))
+            frm.Close()
+        Finally
+            srv.Kill()
+            srv.WaitForExit()
+        End Try
+    End Sub
+
+End Class
