@@ -60,7 +60,7 @@ Public Class FrmPdfViewer
             Cls.Foto = Cls.lstFotosTodas(NroOrdenFoto)
             With Cls.Foto
                 lblTitulo.Text = IIf(.producto_id = 0, "", .Producto.cod_bar & ": ") & .vAdicNombreArchivo
-                lblTitulo.Text = IIf(.orden_id = 0, "", .Orden.nro_orden & ": ") & .vAdicNombreArchivo
+                If .orden_id <> 0 Then lblTitulo.Text = .Orden.nro_orden & ": " & .vAdicNombreArchivo
 
                 If .fotoReal IsNot Nothing Then
                     Dim strm As Stream = New MemoryStream(.fotoReal)

@@ -171,7 +171,7 @@ Public Class ExportarVisoresTests
         Dim v = Application.OpenForms.OfType(Of FrmPdfViewer).Single
         Dim pdf = Control(Of Spire.PdfViewer.Forms.PdfViewer)(v, "pdfViewer")
         Assert.Equal("PDF 1.4, 1 página", pdf.Text)
-        Assert.Contains("uno.pdf", Control(Of Label)(v, "lblTitulo").Text)
+        Assert.Equal("A1: uno.pdf", Control(Of Label)(v, "lblTitulo").Text)
         Llamar(Control(Of PictureBox)(v, "pbxDcha"), "OnClick", EventArgs.Empty)
         Assert.Equal("PDF 1.4, 3 páginas", pdf.Text)
         T2Tecla(v, Keys.Right)
