@@ -38,7 +38,7 @@ Module Programa
             Case "importacion"
                 Application.Run(New FrmImportacionMasivaPDF)
             Case "importar-imagenes"
-                Dim lst = New ClsImagenFoto().ImportarMasivamente()
+                Dim lst = New ClsImagenFoto With {.PermiteImagen = True}.ImportarMasivamente()
                 Console.WriteLine("Fotos importadas: " & If(lst Is Nothing, 0, lst.Count))
             Case "captura"
                 Application.Run(New FrmCapturaImagenes)

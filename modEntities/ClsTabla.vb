@@ -159,7 +159,8 @@ Public MustInherit Class ClsTabla
 
     ''' <summary>The owner object of an id column, loaded again when the id no longer matches.</summary>
     Protected Shared Function Cargado(Of T As {ClsTabla, New})(ByRef campo As T, id As Integer) As T
-        If campo Is Nothing OrElse campo.id <> id Then campo = If(PorId(Of T)(id), New T)
+        ' An object set while the id column is still 0 is kept (callers set the object, then copy its id).
+        If campo Is Nothing OrElse (id <> 0 AndAlso campo.id <> id) Then campo = If(PorId(Of T)(id), New T)
         Return campo
     End Function
 
