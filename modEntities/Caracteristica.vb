@@ -180,16 +180,13 @@ Public Class foto_caracteristica : Inherits ClsTabla
     End Property
 
     Private _Caracteristica As caracteristica
-    Public Property Caracteristica As caracteristica
+    Public ReadOnly Property Caracteristica As caracteristica
         Get
             If _Caracteristica Is Nothing OrElse _Caracteristica.id <> caracteristica_id Then
                 _Caracteristica = ClsEnumerados.Instancia.lstCaracteristica.Find(Function(x) x.id = caracteristica_id)
             End If
             Return Cargado(_Caracteristica, caracteristica_id)
         End Get
-        Set(value As caracteristica)
-            _Caracteristica = value
-        End Set
     End Property
 
     Public ReadOnly Property vTipoDescripcion As String

@@ -77,20 +77,13 @@ Public Class ClsEnumerados
         Admin = 1
     End Enum
 
-    Private Shared _instancia As ClsEnumerados
-    Public Shared ReadOnly Property Instancia As ClsEnumerados
-        Get
-            If _instancia Is Nothing Then _instancia = New ClsEnumerados
-            Return _instancia
-        End Get
-    End Property
+    Public Shared ReadOnly Property Instancia As New ClsEnumerados
 
     Private _lstCaracteristica As List(Of caracteristica)
     ''' <summary>Every characteristic, retired ones too; set to Nothing to read them again.</summary>
     Public Property lstCaracteristica As List(Of caracteristica)
         Get
-            If _lstCaracteristica Is Nothing Then _lstCaracteristica = ClsTabla.Lista(Of caracteristica)(Nothing, "true ORDER BY tipo, orden, id")
-            Return _lstCaracteristica
+            Return ClsTabla.Perezoso(_lstCaracteristica, Function() ClsTabla.Lista(Of caracteristica)(Nothing, "true ORDER BY tipo, orden, id"))
         End Get
         Set(value As List(Of caracteristica))
             _lstCaracteristica = value
@@ -121,8 +114,7 @@ Public Class ClsEnumerados
     Private _lst_Rubro As List(Of rubro)
     Public Property lst_Rubro As List(Of rubro)
         Get
-            If _lst_Rubro Is Nothing Then _lst_Rubro = ClsTabla.Lista(Of rubro)(Nothing, "true ORDER BY cod_bar, id")
-            Return _lst_Rubro
+            Return ClsTabla.Perezoso(_lst_Rubro, Function() ClsTabla.Lista(Of rubro)(Nothing, "true ORDER BY cod_bar, id"))
         End Get
         Set(value As List(Of rubro))
             _lst_Rubro = value

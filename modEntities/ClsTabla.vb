@@ -25,7 +25,7 @@ Public MustInherit Class ClsTabla
     Private Shared ReadOnly _simples As Type() = {GetType(String), GetType(Integer), GetType(Long), GetType(Decimal), GetType(Double), GetType(Boolean), GetType(Date), GetType(Byte())}
 
     Public Property id As Integer
-    <NoPersistir> Public Property EstadoFila As Char
+    Public Property EstadoFila As Char
     Private _adicional As String = ""
     Private _dic As Dictionary(Of String, String)
 
@@ -76,7 +76,7 @@ Public MustInherit Class ClsTabla
         _adicional = JsonConvert.SerializeObject(Dic)
     End Sub
 
-    Protected Friend Function ClavesAdicional() As List(Of String)
+    Protected Function ClavesAdicional() As List(Of String)
         Return Dic.Keys.ToList
     End Function
 
@@ -91,8 +91,8 @@ Public MustInherit Class ClsTabla
         End SyncLock
     End Function
 
-    Protected Shared Function Campos(t As Type) As String
-        Return String.Join(",", Columnas(t).Select(Function(p) p.Name.ToLower))
+    Private Shared Function Seleccion(t As Type, conn As NpgsqlConnection, condicion As String, prms As IDictionary(Of String, Object)) As NpgsqlCommand
+        Return Comando(conn, $"SELECT {String.Join(",", Columnas(t).Select(Function(p) p.Name.ToLower))} FROM {t.Name} WHERE {condicion}", prms)
     End Function
 
     Protected Overridable Sub Cargar(r As NpgsqlDataReader)
@@ -106,13 +106,9 @@ Public MustInherit Class ClsTabla
         Next
     End Sub
 
-    Friend Shared Function Conexion(conn As NpgsqlConnection) As NpgsqlConnection
-        Return If(conn, ClsVariablesSesion.Instancia.getConn)
-    End Function
-
-    ''' <summary>Parameters come in pairs: name, value. Empty dates and Nothing go as NULL.</summary>
-    Friend Shared Function Comando(conn As NpgsqlConnection, sql As String, prms As IDictionary(Of String, Object)) As NpgsqlCommand
-        Dim cmd As New NpgsqlCommand(sql, Conexion(conn))
+    ''' <summary>Empty dates and Nothing go as NULL.</summary>
+    Friend Shared Function Comando(conn As NpgsqlConnection, sql As String, prms As IDictionary(Of String, Object), Optional trn As NpgsqlTransaction = Nothing) As NpgsqlCommand
+        Dim cmd As New NpgsqlCommand(sql, If(conn, ClsVariablesSesion.Instancia.getConn), trn)
         For Each kv In prms
             Dim v = kv.Value
             If v Is Nothing OrElse (TypeOf v Is Date AndAlso CDate(v) = Date.MinValue) Then v = DBNull.Value
@@ -121,6 +117,7 @@ Public MustInherit Class ClsTabla
         Return cmd
     End Function
 
+    ''' <summary>Parameters in pairs: name, value.</summary>
     Friend Shared Function Pares(prms As Object()) As Dictionary(Of String, Object)
         Dim d As New Dictionary(Of String, Object)
         For i = 0 To prms.Length - 2 Step 2
@@ -139,7 +136,7 @@ Public MustInherit Class ClsTabla
     ''' <summary>Rows of T that meet the condition (which may end in ORDER BY).</summary>
     Protected Friend Shared Function Lista(Of T As {ClsTabla, New})(conn As NpgsqlConnection, condicion As String, prms As IDictionary(Of String, Object)) As List(Of T)
         Dim lst As New List(Of T)
-        Using cmd = Comando(conn, $"SELECT {Campos(GetType(T))} FROM {GetType(T).Name} WHERE {condicion}", prms), r = cmd.ExecuteReader
+        Using cmd = Seleccion(GetType(T), conn, condicion, prms), r = cmd.ExecuteReader
             While r.Read
                 Dim x As New T
                 x.Cargar(r)
@@ -153,32 +150,36 @@ Public MustInherit Class ClsTabla
         Return Lista(Of T)(conn, condicion, Pares(prms))
     End Function
 
-    Protected Friend Shared Function PorId(Of T As {ClsTabla, New})(id As Integer) As T
-        Return If(id = 0, Nothing, Lista(Of T)(Nothing, "id=@id", "id", id).FirstOrDefault)
-    End Function
-
     ''' <summary>The owner object of an id column, loaded again when the id no longer matches.</summary>
     Protected Shared Function Cargado(Of T As {ClsTabla, New})(ByRef campo As T, id As Integer) As T
         ' An object set while the id column is still 0 is kept (callers set the object, then copy its id).
-        If campo Is Nothing OrElse (id <> 0 AndAlso campo.id <> id) Then campo = If(PorId(Of T)(id), New T)
+        If campo Is Nothing OrElse (id <> 0 AndAlso campo.id <> id) Then campo = If(If(id = 0, Nothing, Lista(Of T)(Nothing, "id=@id", "id", id).FirstOrDefault), New T)
         Return campo
     End Function
 
-    Protected Shared Function Perezoso(Of T)(ByRef campo As T, cargar As Func(Of T)) As T
+    ''' <summary>The first row that meets the condition; when there is none, a new one is made and inserted.</summary>
+    Protected Shared Function BuscarOCrear(Of T As {ClsTabla, New})(crear As Func(Of T), condicion As String, ParamArray prms As Object()) As T
+        Dim x = Lista(Of T)(Nothing, condicion, prms).FirstOrDefault
+        If x Is Nothing Then
+            x = crear()
+            x.Insert(Nothing, Nothing)
+        End If
+        Return x
+    End Function
+
+    Friend Shared Function Perezoso(Of T)(ByRef campo As T, cargar As Func(Of T)) As T
         If campo Is Nothing Then campo = cargar()
         Return campo
     End Function
 
-    Protected Function LeerPorId(conn As NpgsqlConnection, idLeer As Integer) As Boolean
-        Using cmd = Comando(conn, $"SELECT {Campos(Me.GetType)} FROM {Me.GetType.Name} WHERE id=@id", Pares({"id", idLeer})), r = cmd.ExecuteReader
-            If Not r.Read Then Return False
-            Cargar(r)
-            Return True
+    Protected Sub LeerPorId(conn As NpgsqlConnection, idLeer As Integer)
+        Using cmd = Seleccion(Me.GetType, conn, "id=@id", Pares({"id", idLeer})), r = cmd.ExecuteReader
+            If r.Read Then Cargar(r)
         End Using
-    End Function
+    End Sub
 
     ''' <summary>Reads the row again by id; lists and byte fields loaded on demand are dropped so they load again.</summary>
-    Public Overridable Sub Refresh()
+    Public Sub Refresh()
         Dim t = Me.GetType
         While t IsNot GetType(ClsTabla)
             For Each f In t.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly).Where(Function(x) x.FieldType Is GetType(Byte()) OrElse GetType(IList).IsAssignableFrom(x.FieldType))
@@ -204,27 +205,24 @@ Public MustInherit Class ClsTabla
         Return Columnas(Me.GetType).Where(Function(p) p.Name <> "id").ToDictionary(Function(p) p.Name.ToLower, Function(p) p.GetValue(Me))
     End Function
 
-    Public Overridable Sub Insert(conn As NpgsqlConnection, trn As NpgsqlTransaction)
+    Public Sub Insert(conn As NpgsqlConnection, trn As NpgsqlTransaction)
         Dim v = Valores(True)
-        Using cmd = Comando(conn, $"INSERT INTO {Me.GetType.Name} ({String.Join(",", v.Keys)}) VALUES ({String.Join(",", v.Keys.Select(Function(k) "@" & k))}) RETURNING id", v)
-            cmd.Transaction = trn
+        Using cmd = Comando(conn, $"INSERT INTO {Me.GetType.Name} ({String.Join(",", v.Keys)}) VALUES ({String.Join(",", v.Keys.Select(Function(k) "@" & k))}) RETURNING id", v, trn)
             id = CInt(cmd.ExecuteScalar)
         End Using
     End Sub
 
-    Public Overridable Sub Update(conn As NpgsqlConnection, trn As NpgsqlTransaction)
+    Public Sub Update(conn As NpgsqlConnection, trn As NpgsqlTransaction)
         Dim v = Valores(False)
         Dim sql = $"UPDATE {Me.GetType.Name} SET {String.Join(",", v.Keys.Select(Function(k) k & "=@" & k))} WHERE id=@id"
         v("id") = id
-        Using cmd = Comando(conn, sql, v)
-            cmd.Transaction = trn
+        Using cmd = Comando(conn, sql, v, trn)
             cmd.ExecuteNonQuery()
         End Using
     End Sub
 
-    Public Overridable Sub Delete(conn As NpgsqlConnection, trn As NpgsqlTransaction)
-        Using cmd = Comando(conn, $"DELETE FROM {Me.GetType.Name} WHERE id=@id", Pares({"id", id}))
-            cmd.Transaction = trn
+    Public Sub Delete(conn As NpgsqlConnection, trn As NpgsqlTransaction)
+        Using cmd = Comando(conn, $"DELETE FROM {Me.GetType.Name} WHERE id=@id", Pares({"id", id}), trn)
             cmd.ExecuteNonQuery()
         End Using
     End Sub

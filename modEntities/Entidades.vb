@@ -160,13 +160,10 @@ Public Class salutacion : Inherits ClsTabla
     Public Property Salutacion_categoria As String
 
     Private _lstFoto As List(Of foto)
-    Public Property lstFoto As List(Of foto)
+    Public ReadOnly Property lstFoto As List(Of foto)
         Get
             Return Perezoso(_lstFoto, Function() foto.DeDueno("salutacion_id", id))
         End Get
-        Set(value As List(Of foto))
-            _lstFoto = value
-        End Set
     End Property
 End Class
 
@@ -176,13 +173,10 @@ Public Class salutacion_linea : Inherits ClsTabla
     Public Property cliente_id As Integer
 
     Private _Salutacion As salutacion
-    Public Property Salutacion As salutacion
+    Public ReadOnly Property Salutacion As salutacion
         Get
             Return Cargado(_Salutacion, salutacion_id)
         End Get
-        Set(value As salutacion)
-            _Salutacion = value
-        End Set
     End Property
 
     Private _Cliente As entidad
@@ -228,11 +222,7 @@ Public Class parametro : Inherits ClsTabla
 
     ''' <summary>The parameter's value; a parameter not yet stored is stored with its default, which is returned.</summary>
     Public Shared Function GetValor(nombre As String, porDefecto As String, descripcion As String, acceso As ClsEnumerados.Acceso, grupo As String) As String
-        Dim p = Lista(Of parametro)(Nothing, "nombre=@n", "n", nombre).FirstOrDefault
-        If p IsNot Nothing Then Return p.valor
-        p = New parametro With {.nombre = nombre, .valor = porDefecto, .descripcion = descripcion, .acceso = acceso, .grupo = grupo}
-        p.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Return porDefecto
+        Return BuscarOCrear(Function() New parametro With {.nombre = nombre, .valor = porDefecto, .descripcion = descripcion, .acceso = acceso, .grupo = grupo}, "nombre=@n", "n", nombre).valor
     End Function
 End Class
 
@@ -249,12 +239,8 @@ Public Class usuario_autorizado : Inherits ClsTabla
     ''' </summary>
     Public Shared Function EstaAutorizado(nombre As String, descripcion As String, acceso As ClsEnumerados.Acceso, Optional usuario As String = Nothing) As Boolean
         usuario = If(usuario, ClsVariablesSesion.Instancia.Usuario)
-        Dim u = Lista(Of usuario_autorizado)(Nothing, "usuario=@u AND nombre=@n", "u", usuario, "n", nombre).FirstOrDefault
-        If u Is Nothing Then
-            u = New usuario_autorizado With {.usuario = usuario, .nombre = nombre, .acceso = acceso, .descripcion = If(String.IsNullOrWhiteSpace(descripcion), "Creado dinamicamente", descripcion)}
-            u.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        End If
-        Return u.autorizado
+        Return BuscarOCrear(Function() New usuario_autorizado With {.usuario = usuario, .nombre = nombre, .acceso = acceso, .descripcion = If(String.IsNullOrWhiteSpace(descripcion), "Creado dinamicamente", descripcion)},
+                            "usuario=@u AND nombre=@n", "u", usuario, "n", nombre).autorizado
     End Function
 End Class
 
@@ -297,11 +283,6 @@ Public Class log : Inherits ClsTabla
 
     ''' <summary>The log category of this name, created with these titles and properties when missing.</summary>
     Public Shared Function GetCategoria(nombre As String, titulos As String, propiedades As String) As log_categoria
-        Dim c = Lista(Of log_categoria)(Nothing, "nombre=@n", "n", nombre).FirstOrDefault
-        If c Is Nothing Then
-            c = New log_categoria With {.nombre = nombre, .titulos = titulos, .propiedades = propiedades}
-            c.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        End If
-        Return c
+        Return BuscarOCrear(Function() New log_categoria With {.nombre = nombre, .titulos = titulos, .propiedades = propiedades}, "nombre=@n", "n", nombre)
     End Function
 End Class

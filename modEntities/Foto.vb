@@ -128,13 +128,10 @@ Public Class foto : Inherits ClsTabla
     End Property
 
     Private _Modelo As modelo
-    Public Property Modelo As modelo
+    Public ReadOnly Property Modelo As modelo
         Get
             Return Cargado(_Modelo, modelo_id)
         End Get
-        Set(value As modelo)
-            _Modelo = value
-        End Set
     End Property
 
     Private _lstFotoCaracteristica As List(Of foto_caracteristica)

@@ -41,9 +41,6 @@ Public Class SortList(Of T) : Inherits BindingList(Of T)
     Private _dir As ListSortDirection
     Private _ordenada As Boolean
 
-    Public Sub New()
-    End Sub
-
     Public Sub New(lst As IEnumerable(Of T))
         MyBase.New(lst.ToList)
     End Sub
@@ -70,9 +67,8 @@ Public Class SortList(Of T) : Inherits BindingList(Of T)
 
     Protected Overrides Sub ApplySortCore(prop As PropertyDescriptor, direction As ListSortDirection)
         Dim lst = CType(Items, List(Of T))
-        Dim signo = If(direction = ListSortDirection.Descending, -1, 1)
         Dim ordenados = lst.OrderBy(Function(x) prop.GetValue(x), Comparer(Of Object).Create(AddressOf Comparar)).ToList
-        If signo < 0 Then ordenados.Reverse()
+        If direction = ListSortDirection.Descending Then ordenados.Reverse()
         lst.Clear()
         lst.AddRange(ordenados)
         _prop = prop

@@ -5,15 +5,11 @@ Imports System.Text.RegularExpressions
 Public Class ClsEstilo
 
     ''' <summary>The palette; names are compared ignoring case.</summary>
-    Public Shared ReadOnly Paleta As New Dictionary(Of String, Color)(StringComparer.OrdinalIgnoreCase) From {
+    Private Shared ReadOnly Paleta As New Dictionary(Of String, Color)(StringComparer.OrdinalIgnoreCase) From {
         {"ColorFondo", Color.WhiteSmoke}, {"ForeColor", Color.Black}, {"ColorResaltado", Color.SteelBlue},
-        {"ColorEncabezado", Color.LightSteelBlue}, {"ColorSeleccion", Color.LightSkyBlue},
-        {"SEMAFORO_ROJO", Color.Red}, {"SEMAFORO_AMARILLO", Color.Orange}, {"SEMAFORO_VERDE", Color.Green}}
-
-    Private ReadOnly sesion As Object
+        {"ColorEncabezado", Color.LightSteelBlue}, {"ColorSeleccion", Color.LightSkyBlue}, {"SEMAFORO_ROJO", Color.Red}}
 
     Public Sub New(sesion As Object)
-        Me.sesion = sesion
     End Sub
 
     ''' <summary>Styles the control and, when <paramref name="recursivo"/>, everything inside it.</summary>

@@ -1,7 +1,6 @@
 ''' <summary>
-''' A confirmation: a message, a read-only detail area and the given buttons. ShowDialog returns the
-''' DialogResult of the button pressed (btnAceptar, btnCancelar, btnSi, btnNo, btnAnular,
-''' btnReintentar, btnOmitir).
+''' A confirmation: a message, a read-only detail area and the buttons btnSi, btnNo, btnCancelar (the
+''' only set the module asks for). ShowDialog returns the DialogResult of the button pressed.
 ''' </summary>
 Public Class FrmConfirmar
     Inherits Form
@@ -33,21 +32,11 @@ Public Class FrmConfirmar
         flpBotones.SetBounds(10, 188, 440, 34)
         Controls.AddRange({pbxIcono, lblMensaje, txtDetalle, flpBotones})
 
-        Dim defs As (String, String, DialogResult)()
-        Select Case botones
-            Case MessageBoxButtons.OKCancel : defs = {("btnAceptar", "Aceptar", DialogResult.OK), ("btnCancelar", "Cancelar", DialogResult.Cancel)}
-            Case MessageBoxButtons.AbortRetryIgnore : defs = {("btnAnular", "Anular", DialogResult.Abort), ("btnReintentar", "Reintentar", DialogResult.Retry), ("btnOmitir", "Omitir", DialogResult.Ignore)}
-            Case MessageBoxButtons.YesNoCancel : defs = {("btnSi", "Sí", DialogResult.Yes), ("btnNo", "No", DialogResult.No), ("btnCancelar", "Cancelar", DialogResult.Cancel)}
-            Case MessageBoxButtons.YesNo : defs = {("btnSi", "Sí", DialogResult.Yes), ("btnNo", "No", DialogResult.No)}
-            Case MessageBoxButtons.RetryCancel : defs = {("btnReintentar", "Reintentar", DialogResult.Retry), ("btnCancelar", "Cancelar", DialogResult.Cancel)}
-            Case Else : defs = {("btnAceptar", "Aceptar", DialogResult.OK)}
-        End Select
-        Dim btns = defs.Select(Function(d) New Button With {.Name = d.Item1, .Text = d.Item2, .DialogResult = d.Item3}).ToList
-        For i = btns.Count - 1 To 0 Step -1
-            flpBotones.Controls.Add(btns(i))
-        Next
-        AcceptButton = btns(Math.Min(CInt(botonDefecto) \ 256, btns.Count - 1))
-        CancelButton = If(btns.Find(Function(b) b.DialogResult = DialogResult.Cancel), btns.Last)
+        Dim btns = {("btnSi", "Sí", DialogResult.Yes), ("btnNo", "No", DialogResult.No), ("btnCancelar", "Cancelar", DialogResult.Cancel)}.
+            Select(Function(d) New Button With {.Name = d.Item1, .Text = d.Item2, .DialogResult = d.Item3}).ToArray
+        flpBotones.Controls.AddRange(Enumerable.Reverse(btns).ToArray)
+        AcceptButton = btns(CInt(botonDefecto) \ 256)
+        CancelButton = btns(2)
         ActiveControl = AcceptButton
     End Sub
 End Class

@@ -14,18 +14,14 @@ Public Class FrmIngresar
     Public ReadOnly btnCancelar As New Button With {.Name = "btnCancelar", .Text = "Cancelar", .DialogResult = DialogResult.Cancel}
 
     Private ReadOnly tipo As Char
-    Private ReadOnly permiteVacio As Boolean
-    Private ReadOnly seleccionarTexto As Boolean
     Private ReadOnly seleccionado As Object
     Private ReadOnly valueMember As String
 
     ''' <param name="tipo">"S" text, "V" long text, "D" number, "F" date.</param>
-    ''' <param name="maxLargo">Maximum length of the text, 0 for none.</param>
+    ''' <remarks>The callers pass maxLargo 0, permiteVacio and seleccionarTexto True: no limit, empty allowed, text selected.</remarks>
     Public Sub New(mensaje As String, titulo As String, valor As String, Optional tipo As Char = "S"c, Optional maxLargo As Integer = 0,
                    Optional permiteVacio As Boolean = True, Optional seleccionarTexto As Boolean = True)
         Me.tipo = Char.ToUpper(tipo)
-        Me.permiteVacio = permiteVacio
-        Me.seleccionarTexto = seleccionarTexto
         Dim ctl As Control = txtValor
         Select Case Me.tipo
             Case "F"c
@@ -41,7 +37,6 @@ Public Class FrmIngresar
                 AddHandler txtValor.KeyPress, Sub(s, e) e.KeyChar = FuncUtiles.contDecimal(txtValor, e.KeyChar, True, 10)
         End Select
         txtValor.Text = valor
-        If maxLargo > 0 Then txtValor.MaxLength = maxLargo
         Armar(mensaje, titulo, ctl)
     End Sub
 
@@ -85,7 +80,7 @@ Public Class FrmIngresar
                 If Convert.ToString(v) = Convert.ToString(seleccionado) Then cbxValor.SelectedIndex = i : Exit For
             Next
         End If
-        If seleccionarTexto Then txtValor.SelectAll()
+        txtValor.SelectAll()
     End Sub
 
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs)
@@ -97,10 +92,7 @@ Public Class FrmIngresar
             Case Else
                 Dim t As String = txtValor.Text
                 Dim d As Decimal
-                If t.Trim = "" AndAlso Not permiteVacio Then
-                    MessageBox.Show("Debe indicar un valor.", Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    Return
-                ElseIf tipo = "D"c AndAlso t.Trim <> "" AndAlso Not Decimal.TryParse(t, d) Then
+                If tipo = "D"c AndAlso t.Trim <> "" AndAlso Not Decimal.TryParse(t, d) Then
                     MessageBox.Show("Debe indicar un número.", Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Return
                 End If

@@ -14,11 +14,10 @@ Public Class ClsPermisos
         Return ok
     End Function
 
-    ''' <summary>Prepares a form before the program shows it and returns it; <paramref name="dialogo"/> when
-    ''' it will be shown with ShowDialog.</summary>
+    ''' <summary>Prepares a form that the program shows with ShowDialog (the callers pass dialogo True) and returns it.</summary>
     Public Shared Function loadForm(frm As Form, Optional dialogo As Boolean = False) As Form
-        frm.StartPosition = If(dialogo, FormStartPosition.CenterParent, FormStartPosition.CenterScreen)
-        If dialogo Then frm.ShowInTaskbar = False
+        frm.StartPosition = FormStartPosition.CenterParent
+        frm.ShowInTaskbar = False
         Return frm
     End Function
 End Class

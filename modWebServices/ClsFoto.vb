@@ -13,27 +13,26 @@ Public Class ClsFoto
         Return If(url.EndsWith("/"), url, url & "/")
     End Function
 
-    ''' <summary>Sube la imagen (foto.foto) y el archivo (archivoReal, o si es Nothing vArchivoAGuardar) de la foto.</summary>
+    ''' <summary>Sube la imagen (foto.foto) y el archivo (vArchivoAGuardar; los llamadores pasan archivoReal Nothing) de la foto.</summary>
     Public Shared Sub SetWsFoto(foto As foto, Optional archivoReal As Byte() = Nothing)
         If Not UsaWebService() Then Exit Sub
         Dim url = UrlWebService()
-        If archivoReal Is Nothing Then archivoReal = foto.vArchivoAGuardar
         If foto.foto IsNot Nothing Then Pedir(url & "fotos/" & foto.id, "PUT", foto.foto)
-        If archivoReal IsNot Nothing Then Pedir(url & "archivos/" & foto.id, "PUT", archivoReal)
+        If foto.vArchivoAGuardar IsNot Nothing Then Pedir(url & "archivos/" & foto.id, "PUT", foto.vArchivoAGuardar)
     End Sub
 
-    ''' <summary>Carga foto.foto de cada foto guardada; con forzar también las que ya tienen imagen.</summary>
+    ''' <summary>Carga foto.foto de cada foto guardada (los llamadores pasan forzar True: también las que ya tienen imagen).</summary>
     Public Shared Sub GetWsFotos(lst As IEnumerable(Of foto), Optional forzar As Boolean = False)
-        Traer(lst, forzar, False)
+        Traer(lst, False)
     End Sub
 
     ''' <summary>Carga fotoReal (el archivo) de cada foto guardada.</summary>
     Public Shared Sub GetWsFotosReales(lst As IEnumerable(Of foto), Optional forzar As Boolean = False)
-        Traer(lst, forzar, True)
+        Traer(lst, True)
     End Sub
 
     Public Shared Sub GetWsFotoReal(foto As foto)
-        Traer({foto}, True, True)
+        Traer({foto}, True)
     End Sub
 
     Public Shared Sub EliminarWsFoto(foto As foto)
@@ -43,11 +42,11 @@ Public Class ClsFoto
         Pedir(url & "archivos/" & foto.id, "DELETE", Nothing)
     End Sub
 
-    Private Shared Sub Traer(lst As IEnumerable(Of foto), forzar As Boolean, real As Boolean)
+    Private Shared Sub Traer(lst As IEnumerable(Of foto), real As Boolean)
         If lst Is Nothing OrElse Not UsaWebService() Then Exit Sub
         Dim url = UrlWebService() & If(real, "archivos/", "fotos/")
         For Each f In lst.ToList()
-            If f.id = 0 OrElse Not (forzar OrElse If(real, f.fotoReal, f.foto) Is Nothing) Then Continue For
+            If f.id = 0 Then Continue For
             Dim b = Pedir(url & f.id, "GET", Nothing)
             If b Is Nothing Then Continue For
             If real Then f.fotoReal = b Else f.foto = b

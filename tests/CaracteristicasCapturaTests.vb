@@ -4,13 +4,6 @@ Imports AForge.Video.DirectShow
 ''' <summary>Webcam capture, characteristics maintenance, dynamic characteristics entry and the signature pad.</summary>
 Public Class CaracteristicasCapturaTests
 
-    Private Shared Function Car(tipo As String, descripcion As String, Optional cardinalidad As String = "UNO", Optional orden As Integer = 1, Optional grupo As String = "") As caracteristica
-        Dim c As New caracteristica With {.tipo = tipo, .descripcion = descripcion, .cardinalidad = cardinalidad, .orden = orden, .grupo = grupo}
-        c.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        ClsEnumerados.Instancia.lstCaracteristica = Nothing
-        Return c
-    End Function
-
     ''' <summary>A designer member of a form (its WithEvents backing field).</summary>
     Private Shared Function M(Of T)(frm As Object, nombre As String) As T
         Return CType(Campo(frm, "_" & nombre), T)
@@ -19,14 +12,6 @@ Public Class CaracteristicasCapturaTests
     Private Shared Sub Clic(c As Control)
         Llamar(c, "OnClick", EventArgs.Empty)
     End Sub
-
-    ''' <summary>Chooses a characteristic in the options dialog's combo and accepts it.</summary>
-    Private Shared Function ElegirYAceptar(c As caracteristica) As Action(Of Form)
-        Return Sub(f)
-                   Controles(f).OfType(Of ComboBox).First(Function(x) x.Name = "cbx" & c.id).SelectedValue = c.id
-                   Dialogos.Pulsar("btnConfirmar")(f)
-               End Sub
-    End Function
 
     <Fact>
     Public Sub CapturaConWebcam()
@@ -50,7 +35,7 @@ Public Class CaracteristicasCapturaTests
         b("btnFotoCapturar").PerformClick()
         Assert.Equal(640, pb.Image.Width)
         Assert.True(b("btnFotoConfirmar").Visible And b("btnFotoDescartar").Visible)
-        Using d As New Dialogos(ElegirYAceptar(dni))
+        Using d As New Dialogos(Opciones(dni))
             b("btnFotoConfirmar").PerformClick()
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -68,7 +53,7 @@ Public Class CaracteristicasCapturaTests
         Assert.False(b("btnFotoConfirmar").Visible)
         Esperar(300)
         b("btnFotoCapturar").PerformClick()
-        Using d As New Dialogos(ElegirYAceptar(dni))
+        Using d As New Dialogos(Opciones(dni))
             b("btnFotoConfirmar").PerformClick()
         End Using
         Assert.Equal("2 de 2", lbl.Text)
@@ -300,7 +285,7 @@ Public Class CaracteristicasCapturaTests
         Car("IMAGEN.CALIDAD", "ALTA")
         Car("IMAGEN.CALIDAD", "BAJA", orden:=2)
         Dim sis As New caracteristica With {.tipo = "DOCUMENTO CLIENTE", .descripcion = "DNI", .cardinalidad = "UNO", .esPrecargadaSistema = True}
-        sis.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        sis.Insert(Conn, Nothing)
         ClsEnumerados.Instancia.lstCaracteristica = Nothing
         Dim frm As New FrmCaracteristica(False, "", "", "", "")
         frm.Show()
@@ -348,7 +333,7 @@ Public Class CaracteristicasCapturaTests
         alta.setAdicional(caracteristica.vNombreAdicCampo & "nota", "Nota")
         alta.setAdicional(caracteristica.vNombreAdicOrdenCampo & "nota", 1)
         alta.setAdicional(caracteristica.vNombreAdicTipoCampo & "nota", "TEXTO")
-        alta.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        alta.Insert(Conn, Nothing)
         Dim baja = Car("IMAGEN.CALIDAD", "BAJA", orden:=2)
         Dim rojo = Car("IMAGEN.COLOR", "ROJO", "MULTIPLE"), verde = Car("IMAGEN.COLOR", "VERDE", "MULTIPLE", 2)
         Car("DOCUMENTO CLIENTE", "DNI")

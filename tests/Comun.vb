@@ -38,6 +38,106 @@ Public Module Comun
         Return d
     End Function
 
+    Public Function Conn() As NpgsqlConnection
+        Return ClsVariablesSesion.Instancia.getConn
+    End Function
+
+    ''' <summary>A new product "PRODUCTO cod".</summary>
+    Public Function Prod(cod As String, Optional rubro_id As Integer = 0, Optional marca_id As Integer = 0, Optional cod_proveedor As String = "", Optional precio As Decimal = 0) As producto
+        Dim p As New producto With {.cod_bar = cod, .descripcion = "PRODUCTO " & cod, .rubro_id = rubro_id, .marca_id = marca_id, .cod_proveedor = cod_proveedor, .precio_vta = precio}
+        p.Insert(Conn, Nothing)
+        Return p
+    End Function
+
+    ''' <summary>A new characteristic (the session's list of them is read again).</summary>
+    Public Function Car(tipo As String, descripcion As String, Optional cardinalidad As String = "UNO", Optional orden As Integer = 1, Optional grupo As String = "") As caracteristica
+        Dim c As New caracteristica With {.tipo = tipo, .descripcion = descripcion, .cardinalidad = cardinalidad, .orden = orden, .grupo = grupo}
+        c.Insert(Conn, Nothing)
+        ClsEnumerados.Instancia.lstCaracteristica = Nothing
+        Return c
+    End Function
+
+    ''' <summary>Stores f as the file nombre holding archivo (by default the text "%PDF nombre"): a picture, or else a
+    ''' document shown by its icon; with the characteristic c when given. Returns it as read from the table.</summary>
+    Public Function FotoNueva(f As foto, nombre As String, Optional archivo As Byte() = Nothing, Optional c As caracteristica = Nothing) As foto
+        If archivo Is Nothing Then archivo = Text.Encoding.ASCII.GetBytes("%PDF " & nombre)
+        Dim img = modFunciones.FuncUtiles.Bytes2Image(archivo)
+        f.foto = If(img Is Nothing, modFunciones.FuncUtiles.Image2Bytes(foto.vIconoArchivo(nombre)), archivo)
+        If img IsNot Nothing Then f.ancho = img.Width : f.alto = img.Height
+        f.vArchivoAGuardar = archivo
+        f.setAdicional("NOMBRE", nombre)
+        f.fecha_alta = Date.Now
+        f.Insert(Conn, Nothing)
+        If c IsNot Nothing Then
+            Dim fc As New foto_caracteristica With {.foto_id = f.id, .caracteristica_id = c.id}
+            fc.Insert(Conn, Nothing)
+        End If
+        Dim leida As New foto
+        leida.FillByfoto(f.id, Conn)
+        Return leida
+    End Function
+
+    Public Function Png(ancho As Integer, alto As Integer, Optional color As Color = Nothing) As Byte()
+        Return File.ReadAllBytes(ImagenNueva(CarpetaNueva(), "x.png", ancho, alto, color))
+    End Function
+
+    ''' <summary>Starts the stand-in web service (stubs/ServidorWeb) on a free port of 127.0.0.1, storing under almacen;
+    ''' url gets its address. Its standard output (a line per request) is redirected.</summary>
+    Public Function ServidorWeb(almacen As String, ByRef url As String) As Process
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim puerto = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        url = $"http://127.0.0.1:{puerto}/"
+        Dim exe = Path.Combine(RaizRepositorio, "stubs", "ServidorWeb", "bin", "Debug", "ServidorWeb.exe")
+        Dim srv = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {puerto} ""{almacen}""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        srv.StandardOutput.ReadLine()
+        Return srv
+    End Function
+
+    ''' <summary>Opens FrmImagenes on a product, a category or a list of photos.</summary>
+    Public Function Galeria(p As Object, Optional operar As Boolean = True, Optional copiar As Boolean = False, Optional persistir As Boolean = True) As FrmImagenes
+        Dim frm As New FrmImagenes(False, operar, persistir:=persistir, permitirCopiar:=copiar)
+        frm.CargarImagenes(p)
+        frm.Show()
+        Esperar(100)
+        Return frm
+    End Function
+
+    ''' <summary>Ticks the gallery tiles of the photos with these ids (and clears the others).</summary>
+    Public Sub Marcar(frm As Form, ParamArray ids As Integer())
+        For Each chk In Controles(Control(Of FlowLayoutPanel)(frm, "flpImagenes")).OfType(Of CheckBox)
+            chk.Checked = ids.Contains(CType(chk.Tag, foto).id)
+        Next
+    End Sub
+
+    ''' <summary>A menu item of a form (its WithEvents backing field).</summary>
+    Public Function Item(frm As Form, nombre As String) As ToolStripMenuItem
+        Return CType(Campo(frm, "_" & nombre), ToolStripMenuItem)
+    End Function
+
+    ''' <summary>Opens a context menu of frm (its Opening sets the items up) the way a right click (on origen) does,
+    ''' runs abierto while it is open, and closes it; False when it did not open.</summary>
+    Public Function AbrirMenu(frm As Form, Optional abierto As Action = Nothing, Optional menu As String = "cmsImagen", Optional origen As Control = Nothing) As Boolean
+        Dim cms = CType(Campo(frm, "_" & menu), ContextMenuStrip)
+        cms.Show(If(origen, frm), New Point(5, 5))
+        If origen IsNot Nothing Then Llamar(cms, "SetSourceControl", origen)
+        Esperar(50)
+        Dim visible = cms.Visible
+        If visible Then abierto?.Invoke()
+        cms.Close()
+        Return visible
+    End Function
+
+    ''' <summary>Answers the options dialog (FrmImagenesOpciones) choosing the characteristic c; antes runs before confirming.</summary>
+    Public Function Opciones(c As caracteristica, Optional antes As Action(Of Form) = Nothing) As Action(Of Form)
+        Return Sub(f)
+                   Controles(f).OfType(Of ComboBox).First(Function(x) Equals(x.Tag, c.tipo)).SelectedValue = c.id
+                   antes?.Invoke(f)
+                   Control(Of Button)(f, "btnConfirmar").PerformClick()
+               End Sub
+    End Function
+
     ''' <summary>Writes a PNG of the given size and colour and returns its path.</summary>
     Public Function ImagenNueva(carpeta As String, nombre As String, Optional ancho As Integer = 40, Optional alto As Integer = 30, Optional color As Color = Nothing) As String
         Dim ruta = Path.Combine(carpeta, nombre)
@@ -100,7 +200,7 @@ Public Class Dialogos
     Private ReadOnly respuestas As New Queue(Of Action(Of Form))
     Private ReadOnly tratados As New HashSet(Of Form)
     Private WithEvents tmr As New Timer With {.Interval = 50}
-    ''' <summary>The type and title of each dialog answered (a MessageBox's text too).</summary>
+    ''' <summary>Type, title and text (a MessageBox's, or else its labels') of each dialog answered.</summary>
     Public ReadOnly Vistos As New List(Of String)
 
     Public Sub New(ParamArray acciones As Action(Of Form)())
@@ -109,11 +209,6 @@ Public Class Dialogos
         Next
         tmr.Start()
     End Sub
-
-    Public Function Luego(accion As Action(Of Form)) As Dialogos
-        respuestas.Enqueue(accion)
-        Return Me
-    End Function
 
     Public ReadOnly Property Pendientes As Integer
         Get
@@ -126,7 +221,7 @@ Public Class Dialogos
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible AndAlso Not tratados.Contains(f) Then
                 tratados.Add(f)
-                Vistos.Add(f.GetType.Name & ": " & f.Text & ": " & String.Join(" ", Controles(f).OfType(Of Label).Select(Function(l) l.Text)))
+                Vistos.Add(f.GetType.Name & ": " & f.Text & ": " & If(Campo(f, "msgbox_text"), String.Join(" ", Controles(f).OfType(Of Label).Select(Function(l) l.Text))))
                 respuestas.Dequeue()(f)
                 Return
             End If
@@ -141,6 +236,14 @@ Public Class Dialogos
     ''' <summary>Clicks the button with the given name or text.</summary>
     Public Shared Function Pulsar(boton As String) As Action(Of Form)
         Return Sub(f) Controles(f).OfType(Of Button).First(Function(b) b.Name = boton OrElse b.Text.Replace("&", "") = boton).PerformClick()
+    End Function
+
+    ''' <summary>Writes the text in FrmIngresar and accepts it.</summary>
+    Public Shared Function Escribir(texto As String) As Action(Of Form)
+        Return Sub(f)
+                   Control(Of TextBox)(f, "txtValor").Text = texto
+                   Pulsar("btnAceptar")(f)
+               End Sub
     End Function
 
     ''' <summary>Chooses the given files in an OpenFileDialog (or the name in a SaveFileDialog).</summary>

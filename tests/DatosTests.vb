@@ -1,10 +1,6 @@
 ''' <summary>Rules of the data layer (modEntities) that the jobs rest on.</summary>
 Public Class DatosTests
 
-    Private Shared Function Conn() As Npgsql.NpgsqlConnection
-        Return ClsVariablesSesion.Instancia.getConn
-    End Function
-
     Private Shared Function Imagen() As Image
         Return Image.FromFile(ImagenNueva(CarpetaNueva(), "frente.png", 40, 30))
     End Function
@@ -12,8 +8,7 @@ Public Class DatosTests
     <Fact>
     Public Sub FotoConCaracteristicasVuelveEntera()
         Preparar()
-        Dim p As New producto With {.cod_bar = "P1", .descripcion = "ARROZ"}
-        p.Insert(Conn, Nothing)
+        Dim p = Prod("P1")
         Dim car As New caracteristica With {.tipo = "IMAGEN.CATEGORIA", .descripcion = "FRENTE", .cardinalidad = "UNO", .orden = 1}
         car.setAdicional(caracteristica.vNombreAdicCampo & "peso", "Peso")
         car.setAdicional(caracteristica.vNombreAdicTipoCampo & "peso", "NUMERO")
@@ -35,7 +30,7 @@ Public Class DatosTests
         Assert.Equal(f.foto, g.foto)
         Assert.Equal(f.foto, g.fotoReal)
         Assert.Equal({40, 30, p.id}, {g.ancho, g.alto, g.producto_id})
-        Assert.Equal({"frente.png", "de frente", "P1 ARROZ"}, {g.vAdicNombreArchivo, g.observacion, g.vDescripcionProducto})
+        Assert.Equal({"frente.png", "de frente", "P1 PRODUCTO P1"}, {g.vAdicNombreArchivo, g.observacion, g.vDescripcionProducto})
         Assert.True(g.vFechaAlta.HasValue)
         Assert.False(g.vBaja)
         g.vTipoCarAMostrar = "IMAGEN.CATEGORIA"

@@ -3,47 +3,6 @@ Imports System.Text
 
 ''' <summary>The documents of clients, procedures and work orders (issue 9, jobs 13-15).</summary>
 Public Class DocumentosTests
-    Friend Shared Function Car(tipo As String, descripcion As String, Optional orden As Integer = 1) As caracteristica
-        Dim c As New caracteristica With {.tipo = tipo, .descripcion = descripcion, .cardinalidad = "UNO", .orden = orden}
-        c.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        ClsEnumerados.Instancia.lstCaracteristica = Nothing
-        Return c
-    End Function
-
-    ''' <summary>Stores f as the document nombre (a PDF) with the characteristic c.</summary>
-    Friend Shared Function Doc(f As foto, c As caracteristica, nombre As String) As foto
-        f.foto = modFunciones.FuncUtiles.Image2Bytes(foto.vIconoArchivo(nombre))
-        f.vArchivoAGuardar = Encoding.ASCII.GetBytes("%PDF " & nombre)
-        f.setAdicional("NOMBRE", nombre)
-        f.fecha_alta = Date.Now
-        f.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        If c IsNot Nothing Then
-            Dim fc As New foto_caracteristica With {.foto_id = f.id, .caracteristica_id = c.id}
-            fc.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        End If
-        Return f
-    End Function
-
-    ''' <summary>Answers the options dialog choosing the characteristic c.</summary>
-    Friend Shared Function Opciones(c As caracteristica, Optional antes As Action(Of Form) = Nothing) As Action(Of Form)
-        Return Sub(f)
-                   Controles(f).OfType(Of ComboBox).First(Function(x) Equals(x.Tag, c.tipo)).SelectedValue = c.id
-                   antes?.Invoke(f)
-                   Control(Of Button)(f, "btnConfirmar").PerformClick()
-               End Sub
-    End Function
-
-    Friend Shared Function Item(frm As Object, nombre As String) As ToolStripItem
-        Return CType(Campo(frm, "_" & nombre), ToolStripItem)
-    End Function
-
-    Private Shared Function Escribir(texto As String) As Action(Of Form)
-        Return Sub(f)
-                   Control(Of TextBox)(f, "txtValor").Text = texto
-                   Control(Of Button)(f, "btnAceptar").PerformClick()
-               End Sub
-    End Function
-
     Private Shared Function Pdf(carpeta As String, nombre As String) As String
         Dim ruta = Path.Combine(carpeta, nombre)
         File.WriteAllText(ruta, "%PDF-1.4 " & nombre)
@@ -57,11 +16,11 @@ Public Class DocumentosTests
     <Fact>
     Public Sub PantallaDocumentosCliente()
         Preparar()
-        Dim dni = Car("DOCUMENTO CLIENTE", "DNI", 1), cuit = Car("DOCUMENTO CLIENTE", "CUIT", 2)
+        Dim dni = Car("DOCUMENTO CLIENTE", "DNI", orden:=1), cuit = Car("DOCUMENTO CLIENTE", "CUIT", orden:=2)
         Dim ent As New entidad With {.apellido = "PEREZ", .nombre = "JUAN", .nro_documento = "123"}
-        ent.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Doc(New foto With {.entidad_id = ent.id, .conciliado = True}, dni, "dni.pdf")
-        Doc(New foto With {.entidad_id = ent.id}, cuit, "cuit.pdf")
+        ent.Insert(Conn, Nothing)
+        FotoNueva(New foto With {.entidad_id = ent.id, .conciliado = True}, "dni.pdf", c:=dni)
+        FotoNueva(New foto With {.entidad_id = ent.id}, "cuit.pdf", c:=cuit)
         Dim frm As New FrmImagenesEntidadAdm(ent, "DOCUMENTO CLIENTE", True, True)
         frm.Show()
         Esperar()
@@ -86,7 +45,7 @@ Public Class DocumentosTests
         Assert.Equal("%PDF-1.4 poliza.pdf", Encoding.ASCII.GetString(CType(Sql("SELECT archivo FROM foto WHERE id = @p0", nuevo), Byte())))
 
         Elegir(dgv, nuevo)
-        Using d As New Dialogos(Escribir("Póliza 2024"), Dialogos.Cerrar(DialogResult.OK))
+        Using d As New Dialogos(Dialogos.Escribir("Póliza 2024"), Dialogos.Cerrar(DialogResult.OK))
             Item(frm, "btnModificarObservacion").PerformClick()
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -124,8 +83,8 @@ Public Class DocumentosTests
         Preparar()
         Dim dni = Car("DOCUMENTO CLIENTE", "DNI")
         Dim ent As New entidad With {.apellido = "GOMEZ", .nro_documento = "456"}
-        ent.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim f1 = Doc(New foto With {.entidad_id = ent.id, .conciliado = True}, dni, "dni.pdf")
+        ent.Insert(Conn, Nothing)
+        Dim f1 = FotoNueva(New foto With {.entidad_id = ent.id, .conciliado = True}, "dni.pdf", c:=dni)
         Dim frm As New FrmImagenesEntidadAdm(ent, "DOCUMENTO CLIENTE", True, True)
         frm.Show()
         Esperar()
@@ -181,11 +140,11 @@ Public Class DocumentosTests
     <Fact>
     Public Sub DocumentosClienteSinPersistirQuedanEnMemoria()
         Preparar()
-        Dim dni = Car("DOCUMENTO CLIENTE", "DNI", 1), cuit = Car("DOCUMENTO CLIENTE", "CUIT", 2)
+        Dim dni = Car("DOCUMENTO CLIENTE", "DNI", orden:=1), cuit = Car("DOCUMENTO CLIENTE", "CUIT", orden:=2)
         Dim ent As New entidad With {.apellido = "DIAZ", .nro_documento = "789"}
-        ent.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim f1 = Doc(New foto With {.entidad_id = ent.id, .conciliado = True}, dni, "dni.pdf")
-        Dim f2 = Doc(New foto With {.entidad_id = ent.id, .conciliado = True}, cuit, "cuit.pdf")
+        ent.Insert(Conn, Nothing)
+        Dim f1 = FotoNueva(New foto With {.entidad_id = ent.id, .conciliado = True}, "dni.pdf", c:=dni)
+        Dim f2 = FotoNueva(New foto With {.entidad_id = ent.id, .conciliado = True}, "cuit.pdf", c:=cuit)
         Dim frm As New FrmImagenesEntidadAdm(ent, "DOCUMENTO CLIENTE", False)
         frm.Show()
         Esperar()
@@ -218,10 +177,10 @@ Public Class DocumentosTests
     <Fact>
     Public Sub PantallaDocumentosTramite()
         Preparar()
-        Dim form = Car("TRAMITE", "FORMULARIO", 1), plano = Car("TRAMITE", "PLANO", 2)
+        Dim form = Car("TRAMITE", "FORMULARIO", orden:=1), plano = Car("TRAMITE", "PLANO", orden:=2)
         Dim tra As New tramite With {.numero = "T-100"}
-        tra.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim f1 = Doc(New foto With {.tramite_id = tra.id}, form, "formulario.pdf")
+        tra.Insert(Conn, Nothing)
+        Dim f1 = FotoNueva(New foto With {.tramite_id = tra.id}, "formulario.pdf", c:=form)
         Dim frm As New FrmImagenesTramiteAdm(tra, True)
         frm.Show()
         Esperar()
@@ -256,7 +215,7 @@ Public Class DocumentosTests
     Public Sub ImagenesOrdenConAutorizacion()
         Preparar()
         Dim ord As New orden With {.nro_orden = 77}
-        ord.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ord.Insert(Conn, Nothing)
         Dim frm As New FrmImagenesOrden(ord, False, True, "ORDEN.CARACTERISTICA", True, True)
         frm.Show()
         Esperar()

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 
 ''' <summary>FrmImagenes with a product or a category: gallery, import, description, characteristics, order, retire, delete, copy.</summary>
 Public Class GaleriaProductoTests
@@ -18,18 +16,8 @@ Public Class GaleriaProductoTests
     End Sub
 
 #Region "Ayudas"
-    Private Shared Function Cn() As Npgsql.NpgsqlConnection
-        Return ClsVariablesSesion.Instancia.getConn
-    End Function
-
     Private Shared Function Contar(texto As String, ParamArray valores As Object()) As Integer
         Return CInt(Sql("SELECT count(*) FROM " & texto, valores))
-    End Function
-
-    Private Shared Function NuevoProducto(cod As String, Optional precio As Decimal = 0) As producto
-        Dim p As New producto With {.cod_bar = cod, .descripcion = "PROD " & cod, .precio_vta = precio}
-        p.Insert(Cn, Nothing)
-        Return p
     End Function
 
     ''' <summary>IMAGEN.CALIDAD value with the NUMERO extra field PESO.</summary>
@@ -38,7 +26,7 @@ Public Class GaleriaProductoTests
         c.setAdicional("campo_PESO", "Peso")
         c.setAdicional("tipo_campo_PESO", "NUMERO")
         c.setAdicional("orden_campo_PESO", "1")
-        c.Insert(Cn, Nothing)
+        c.Insert(Conn, Nothing)
         ClsEnumerados.Instancia.lstCaracteristica = Nothing
         Return c
     End Function
@@ -54,21 +42,13 @@ Public Class GaleriaProductoTests
         End Using
         f.setAdicional("NOMBRE", "foto" & nro & ".png")
         f.vArchivoAGuardar = f.foto
-        f.Insert(Cn, Nothing)
+        f.Insert(Conn, Nothing)
         If car IsNot Nothing Then
             Dim fc As New foto_caracteristica With {.foto_id = f.id, .caracteristica_id = car.id}
             If peso <> "" Then fc.setAdicional("campo_PESO", peso)
-            fc.Insert(Cn, Nothing)
+            fc.Insert(Conn, Nothing)
         End If
         Return f
-    End Function
-
-    Private Shared Function Abrir(p As producto, Optional operar As Boolean = True, Optional copiar As Boolean = False, Optional persistir As Boolean = True) As FrmImagenes
-        Dim frm As New FrmImagenes(False, operar, persistir:=persistir, permitirCopiar:=copiar)
-        frm.CargarImagenes(p)
-        frm.Show()
-        Esperar(100)
-        Return frm
     End Function
 
     Private Shared Function Fichas(frm As FrmImagenes) As List(Of FlowLayoutPanel)
@@ -79,28 +59,6 @@ Public Class GaleriaProductoTests
         Return Controles(ficha).OfType(Of Label).Select(Function(l) l.Text).ToList
     End Function
 
-    ''' <summary>Ticks the tiles of the photos with these ids (and clears the others).</summary>
-    Private Shared Sub Marcar(frm As FrmImagenes, ParamArray ids As Integer())
-        For Each chk In Controles(Control(Of FlowLayoutPanel)(frm, "flpImagenes")).OfType(Of CheckBox)
-            chk.Checked = ids.Contains(CType(chk.Tag, foto).id)
-        Next
-    End Sub
-
-    Private Shared Function Item(frm As FrmImagenes, nombre As String) As ToolStripMenuItem
-        Return CType(Campo(frm, "_" & nombre), ToolStripMenuItem)
-    End Function
-
-    ''' <summary>Opens the tiles' context menu the way a right click does; False when it did not open.</summary>
-    Private Shared Function AbrirMenu(frm As FrmImagenes, Optional abierto As Action = Nothing) As Boolean
-        Dim cms = CType(Campo(frm, "_cmsImagen"), ContextMenuStrip)
-        cms.Show(frm, New Point(5, 5))
-        Esperar(50)
-        Dim visible = cms.Visible
-        If visible Then abierto?.Invoke()
-        cms.Close()
-        Return visible
-    End Function
-
     Private Shared Function Peso(f As Form, car As caracteristica) As TextBox
         Return Controles(f).OfType(Of TextBox).First(Function(t) TypeOf t.Tag Is caracteristica AndAlso CType(t.Tag, caracteristica).id = car.id)
     End Function
@@ -109,13 +67,11 @@ Public Class GaleriaProductoTests
         Return Control(Of ComboBox)(frm, "cbxBaja")
     End Function
 
-    ''' <summary>Answers FrmImagenesOpciones: chooses the value of the characteristic's type and writes its PESO.</summary>
-    Private Shared Function Opciones(car As caracteristica, valor As String, Optional visto As Action(Of Form) = Nothing) As Action(Of Form)
+    ''' <summary>Answers FrmImagenesOpciones choosing car and writing its PESO; visto first sees the dialog as it opened.</summary>
+    Private Shared Function OpcionesPeso(car As caracteristica, valor As String, Optional visto As Action(Of Form) = Nothing) As Action(Of Form)
         Return Sub(f)
                    visto?.Invoke(f)
-                   Controles(f).OfType(Of ComboBox).First(Function(c) TypeOf c.Tag Is String).SelectedValue = car.id
-                   Peso(f, car).Text = valor
-                   Dialogos.Pulsar("btnConfirmar")(f)
+                   Opciones(car, Sub(g) Peso(g, car).Text = valor)(f)
                End Sub
     End Function
 #End Region
@@ -124,14 +80,14 @@ Public Class GaleriaProductoTests
     <Fact>
     Public Sub Galeria_MuestraFichasFiltraYMarca()
         Dim alta = NuevaCalidad("ALTA", 1)
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 1, "Frente", alta, "5")
         Dim f2 = NuevaFoto(p, 2, ancho:=50)
         Dim f3 = NuevaFoto(p, 3)
         Sql("UPDATE foto SET fecha_baja=@p0 WHERE id=@p1", New Date(2024, 4, 6), f3.id)
-        Dim frm = Abrir(p)
+        Dim frm = Galeria(p)
 
-        Assert.Equal("P1 PROD P1", Control(Of Label)(frm, "lblTitulo").Text)
+        Assert.Equal("P1 PRODUCTO P1", Control(Of Label)(frm, "lblTitulo").Text)
         Dim fs = Fichas(frm)
         Assert.Equal({f1.id, f2.id}, fs.Select(Function(x) CType(x.Tag, foto).id))
         Assert.Equal({"Frente", "CALIDAD: ALTA", "Peso: 5", "40 x 30", New Date(2024, 3, 5).ToShortDateString}, Textos(fs(0)))
@@ -154,21 +110,16 @@ Public Class GaleriaProductoTests
     Public Sub Importar_ConCaracteristicasDuplicadoLogYVentaWeb()
         Dim alta = NuevaCalidad("ALTA", 1)
         NuevaCalidad("BAJA", 2)
-        Dim p = NuevoProducto("P1", 100)
+        Dim p = Prod("P1", precio:=100)
         Dim vieja = NuevaFoto(p)
-        Dim libre As New TcpListener(IPAddress.Loopback, 0)
-        libre.Start()
-        Dim nro = CType(libre.LocalEndpoint, IPEndPoint).Port
-        libre.Stop()
-        Dim almacen = CarpetaNueva()
-        Sql("INSERT INTO parametro (nombre, valor) VALUES ('VENTA WEB DELIMART', '1'), ('URL VENTA WEB DELIMART', @p0)", $"http://127.0.0.1:{nro}/productos")
-        Using srv = Process.Start(New ProcessStartInfo("mono", $"""{Path.Combine(RaizRepositorio, "stubs", "ServidorWeb", "bin", "Debug", "ServidorWeb.exe")}"" {nro} ""{almacen}""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim almacen = CarpetaNueva(), url As String = Nothing
+        Using srv = ServidorWeb(almacen, url)
+            Sql("INSERT INTO parametro (nombre, valor) VALUES ('VENTA WEB DELIMART', '1'), ('URL VENTA WEB DELIMART', @p0)", url & "productos")
             Try
-                srv.StandardOutput.ReadLine()
-                Dim frm = Abrir(p)
+                Dim frm = Galeria(p)
                 Dim repetida = ImagenNueva(carpeta, "igual.png")
                 Dim nueva = ImagenNueva(carpeta, "P1_FRENTE.png", 50, 50)
-                Using d As New Dialogos(Dialogos.Archivos(repetida, nueva), Opciones(alta, "7"), Dialogos.Pulsar("btnNo"))
+                Using d As New Dialogos(Dialogos.Archivos(repetida, nueva), OpcionesPeso(alta, "7"), Dialogos.Pulsar("btnNo"))
                     Control(Of Button)(frm, "btnImportar").PerformClick()
                     Assert.Equal(0, d.Pendientes)
                     Assert.StartsWith("FrmConfirmar: Confirmar: Se ha encontrado una imagen similar", d.Vistos(2))
@@ -196,12 +147,9 @@ Public Class GaleriaProductoTests
     <Fact>
     Public Sub Rubro_GaleriaEImportacion()
         Dim r As New rubro With {.cod_bar = "R1", .descripcion = "BEBIDAS"}
-        r.Insert(Cn, Nothing)
+        r.Insert(Conn, Nothing)
         Dim vieja = NuevaFoto(r:=r, obs:="Vieja")
-        Dim frm As New FrmImagenes(False, True)
-        frm.CargarImagenes(r)
-        frm.Show()
-        Esperar(100)
+        Dim frm = Galeria(r)
         Assert.Equal("R1 BEBIDAS", Control(Of Label)(frm, "lblTitulo").Text)
         Assert.Contains("Vieja", Textos(Fichas(frm).Single))
 
@@ -216,9 +164,9 @@ Public Class GaleriaProductoTests
 
     <Fact>
     Public Sub Descripcion_DeLasFotosMarcadas()
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 1, "Frente"), f2 = NuevaFoto(p, 2, "FRENTE "), f3 = NuevaFoto(p, 3, "Otra")
-        Dim frm = Abrir(p)
+        Dim frm = Galeria(p)
         Marcar(frm, f1.id, f2.id)
         Dim propuesta As String = Nothing
         Using d As New Dialogos(Sub(f)
@@ -240,19 +188,19 @@ Public Class GaleriaProductoTests
     Public Sub Caracteristicas_PorDialogoYPorSubmenu()
         Dim alta = NuevaCalidad("ALTA", 1), baja = NuevaCalidad("BAJA", 2)
         Dim cliente As New caracteristica With {.tipo = "DOCUMENTO CLIENTE", .descripcion = "DNI"}
-        cliente.Insert(Cn, Nothing)
+        cliente.Insert(Conn, Nothing)
         Dim interior As New caracteristica With {.tipo = "IMAGEN.CATEGORIA", .descripcion = "INTERIOR", .cardinalidad = "UNO"}
-        interior.Insert(Cn, Nothing)
+        interior.Insert(Conn, Nothing)
         ClsEnumerados.Instancia.lstCaracteristica = Nothing
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 1, car:=alta, peso:="5"), f2 = NuevaFoto(p, 2)
         Sql("INSERT INTO foto_caracteristica (foto_id, caracteristica_id) VALUES (@p0, @p1)", f1.id, interior.id)
         Dim ids = Function(idFoto As Integer) CStr(Sql("SELECT string_agg(caracteristica_id::text, ',' ORDER BY id) FROM foto_caracteristica WHERE foto_id=@p0", idFoto))
-        Dim frm = Abrir(p)
+        Dim frm = Galeria(p)
 
         Marcar(frm, f1.id)
         Dim propuesto As String = Nothing
-        Using d As New Dialogos(Opciones(baja, "9", Sub(f) propuesto = Controles(f).OfType(Of ComboBox).First(Function(c) TypeOf c.Tag Is String).Text & " " & Peso(f, alta).Text))
+        Using d As New Dialogos(OpcionesPeso(baja, "9", Sub(f) propuesto = Controles(f).OfType(Of ComboBox).First(Function(c) TypeOf c.Tag Is String).Text & " " & Peso(f, alta).Text))
             Item(frm, "btnModificarCaracteristicas").PerformClick()
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -278,9 +226,9 @@ Public Class GaleriaProductoTests
 
     <Fact>
     Public Sub Mover_UnaFotoAOtraPosicion()
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 2), f2 = NuevaFoto(p, 5), f3 = NuevaFoto(p, 9)
-        Dim frm = Abrir(p)
+        Dim frm = Galeria(p)
         Marcar(frm, f1.id)
         Assert.True(AbrirMenu(frm))
         Dim mover = Item(frm, "btnMover")
@@ -296,9 +244,9 @@ Public Class GaleriaProductoTests
 
     <Fact>
     Public Sub Baja_YReactivacionConSuLog()
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 1, "Uno"), f2 = NuevaFoto(p, 2, "Dos")
-        Dim frm = Abrir(p)
+        Dim frm = Galeria(p)
         Marcar(frm, f1.id, f2.id)
         Using d As New Dialogos(Dialogos.Cerrar(DialogResult.Yes), Dialogos.Cerrar(DialogResult.OK))
             Item(frm, "btnBajaFoto").PerformClick()
@@ -318,7 +266,7 @@ Public Class GaleriaProductoTests
 
         Dim leido As New producto With {.id = p.id}
         leido.Refresh()
-        frm = Abrir(leido)
+        frm = Galeria(leido)
         Combo(frm).SelectedValue = True
         Assert.Equal({f2.id}, Fichas(frm).Select(Function(x) CType(x.Tag, foto).id))
         Marcar(frm, f2.id)
@@ -335,9 +283,9 @@ Public Class GaleriaProductoTests
     <Fact>
     Public Sub Eliminar_ConSuLog()
         Dim alta = NuevaCalidad("ALTA", 1)
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 1, "Uno", alta, "5"), f2 = NuevaFoto(p, 2)
-        Dim frm = Abrir(p)
+        Dim frm = Galeria(p)
         Dim motivo As String = Nothing
         AddHandler frm.DatosActualizados, Sub(l, m) motivo = m
         Marcar(frm, f1.id)
@@ -357,11 +305,11 @@ Public Class GaleriaProductoTests
     <Fact>
     Public Sub Copiar_AOtroProducto()
         Dim alta = NuevaCalidad("ALTA", 1)
-        Dim origen = NuevoProducto("P1"), destino = NuevoProducto("P2")
+        Dim origen = Prod("P1"), destino = Prod("P2")
         Dim f1 = NuevaFoto(origen, 1, "Uno", alta, "5")
         Sql("UPDATE foto SET archivo=@p0 WHERE id=@p1", New Byte() {1, 2, 3}, f1.id)
         NuevaFoto(origen, 2)
-        Dim frm = Abrir(origen, copiar:=True)
+        Dim frm = Galeria(origen, copiar:=True)
         Dim copiadas As List(Of foto) = Nothing
         AddHandler frm.ImagenesCopiadas, Sub(l)
                                              copiadas = l.ToList
@@ -387,10 +335,10 @@ Public Class GaleriaProductoTests
 #Region "Reglas"
     <Fact>
     Public Sub Menu_SegunSeleccionPermisoYSoloLectura()
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 1), f2 = NuevaFoto(p, 2)
         Sql("UPDATE foto SET fecha_baja=@p0 WHERE id=@p1", New Date(2024, 4, 6), f2.id)
-        Dim frm = Abrir(p)
+        Dim frm = Galeria(p)
         Combo(frm).SelectedIndex = 0
         Assert.False(AbrirMenu(frm))
         Marcar(frm, f1.id, f2.id)
@@ -407,7 +355,7 @@ Public Class GaleriaProductoTests
         Assert.False(Item(frm, "btnReactivarFoto").Enabled)
         frm.Close()
 
-        frm = Abrir(p, operar:=False)
+        frm = Galeria(p, operar:=False)
         Assert.False(Control(Of Button)(frm, "btnImportar").Visible)
         Marcar(frm, f1.id)
         Assert.True(AbrirMenu(frm))
@@ -417,14 +365,11 @@ Public Class GaleriaProductoTests
 
     <Fact>
     Public Sub SinPersistir_LosCambiosQuedanEnMemoria()
-        Dim p = NuevoProducto("P1")
+        Dim p = Prod("P1")
         Dim f1 = NuevaFoto(p, 1, "Uno"), f2 = NuevaFoto(p, 2, "Dos")
-        Dim frm = Abrir(p, persistir:=False)
+        Dim frm = Galeria(p, persistir:=False)
         Marcar(frm, f1.id)
-        Using d As New Dialogos(Sub(f)
-                                    Control(Of TextBox)(f, "txtValor").Text = "Nueva"
-                                    Dialogos.Pulsar("btnAceptar")(f)
-                                End Sub)
+        Using d As New Dialogos(Dialogos.Escribir("Nueva"))
             Item(frm, "btnModificarObservacion").PerformClick()
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -438,7 +383,7 @@ Public Class GaleriaProductoTests
         Assert.Equal(2, Contar("foto WHERE observacion IN ('Uno', 'Dos')"))
 
         Dim nuevo As New producto With {.EstadoFila = "N"c}
-        frm = Abrir(nuevo, persistir:=False)
+        frm = Galeria(nuevo, persistir:=False)
         Using d As New Dialogos(Dialogos.Archivos(ImagenNueva(carpeta, "n.png", 60, 20)))
             Control(Of Button)(frm, "btnImportar").PerformClick()
             Assert.Equal(0, d.Pendientes)
@@ -452,8 +397,8 @@ Public Class GaleriaProductoTests
     <Fact>
     Public Sub Importar_CanceladoOConArchivoInvalido()
         Dim alta = NuevaCalidad("ALTA", 1)
-        Dim p = NuevoProducto("P1")
-        Dim frm = Abrir(p)
+        Dim p = Prod("P1")
+        Dim frm = Galeria(p)
         Dim png = ImagenNueva(carpeta, "a.png"), txt = Path.Combine(carpeta, "notas.txt"), errores = Path.Combine(carpeta, "errores.txt")
         File.WriteAllText(txt, "x")
         Using d As New Dialogos(Dialogos.Cerrar(DialogResult.Cancel), Dialogos.Archivos(png), Dialogos.Pulsar("btnCancelar"))
@@ -463,7 +408,7 @@ Public Class GaleriaProductoTests
         End Using
         Assert.Equal(0, Contar("foto"))
 
-        Using d As New Dialogos(Dialogos.Archivos(txt, png), Opciones(alta, "1"), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores))
+        Using d As New Dialogos(Dialogos.Archivos(txt, png), OpcionesPeso(alta, "1"), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores))
             Control(Of Button)(frm, "btnImportar").PerformClick()
             Assert.Equal(0, d.Pendientes)
         End Using

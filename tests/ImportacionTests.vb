@@ -2,28 +2,21 @@ Imports System.IO
 
 ''' <summary>Bulk imports and the product photo lists of a host screen (issue 9, jobs 19, 20 and 25).</summary>
 Public Class ImportacionTests
-    Private Shared Function Prod(cod As String, Optional rubro_id As Integer = 0, Optional marca_id As Integer = 0, Optional cod_proveedor As String = "") As producto
-        Dim p As New producto With {.cod_bar = cod, .descripcion = "PRODUCTO " & cod, .rubro_id = rubro_id, .marca_id = marca_id, .cod_proveedor = cod_proveedor}
-        p.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Return p
-    End Function
-
     Private Shared Function Rubro(cod As String, Optional padre As Integer = 0) As rubro
         Dim r As New rubro With {.cod_bar = cod, .descripcion = "RUBRO " & cod, .rubro_padre_id = padre}
-        r.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        r.Insert(Conn, Nothing)
         ClsEnumerados.Instancia.lst_Rubro = Nothing
         Return r
     End Function
 
     Private Shared Sub Foto(p As producto, ancho As Integer, alto As Integer, alta As Date, Optional car As caracteristica = Nothing)
-        Dim f As New foto With {.producto_id = p.id, .ancho = ancho, .alto = alto}
-        DocumentosTests.Doc(f, car, p.cod_bar & ".png")
+        Dim f = FotoNueva(New foto With {.producto_id = p.id, .ancho = ancho, .alto = alto}, p.cod_bar & ".png", c:=car)
         Sql("UPDATE foto SET fecha_alta = @p0 WHERE id = @p1", alta, f.id)
     End Sub
 
     ''' <summary>Answers the options dialog of a bulk import (characteristic c; with the supplier's code when porProveedor).</summary>
-    Private Shared Function Opciones(c As caracteristica, Optional porProveedor As Boolean = False) As Action(Of Form)
-        Return DocumentosTests.Opciones(c, Sub(f)
+    Private Shared Function OpcionesMasivas(c As caracteristica, Optional porProveedor As Boolean = False) As Action(Of Form)
+        Return Opciones(c, Sub(f)
                                                Control(Of CheckBox)(f, "chkObservacion").Checked = True
                                                Control(Of RadioButton)(f, "rbtCodProv").Checked = porProveedor
                                            End Sub)
@@ -36,7 +29,7 @@ Public Class ImportacionTests
     <Fact>
     Public Sub ImportacionMasivaDeImagenesDeProductos()
         Preparar()
-        Dim alta = DocumentosTests.Car("IMAGEN.CALIDAD", "ALTA")
+        Dim alta = Car("IMAGEN.CALIDAD", "ALTA")
         Dim a1 = Prod("A1"), b2 = Prod("B2")
         Dim carpeta = CarpetaNueva(), errores = Path.Combine(CarpetaNueva(), "errores.txt")
         ImagenNueva(carpeta, "A1_frente.png", 60, 40)
@@ -44,7 +37,7 @@ Public Class ImportacionTests
         ImagenNueva(carpeta, "ZZ_lado.png", 20, 20)
         File.WriteAllText(Path.Combine(carpeta, "nota.txt"), "no es una imagen")
         Dim lst As List(Of foto)
-        Using d As New Dialogos(Dialogos.Carpeta(carpeta), Opciones(alta), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores))
+        Using d As New Dialogos(Dialogos.Carpeta(carpeta), OpcionesMasivas(alta), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores))
             lst = (New ClsImagenFoto With {.PermiteImagen = True}).ImportarMasivamente()
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -61,7 +54,7 @@ Public Class ImportacionTests
     <Fact>
     Public Sub ImportacionMasivaPorCodigoDeProveedor()
         Preparar()
-        Dim alta = DocumentosTests.Car("IMAGEN.CALIDAD", "ALTA")
+        Dim alta = Car("IMAGEN.CALIDAD", "ALTA")
         Dim p = Prod("A1", cod_proveedor:="P-77")
         Prod("B2", cod_proveedor:="P-88")
         Prod("C3", cod_proveedor:="P-88")
@@ -69,7 +62,7 @@ Public Class ImportacionTests
         ImagenNueva(carpeta, "P-77_lateral.png", 60, 40)
         ImagenNueva(carpeta, "P-88.png", 30, 70)
         ImagenNueva(carpeta, "A1.png", 20, 20)
-        Using d As New Dialogos(Dialogos.Carpeta(carpeta), Opciones(alta, True), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores))
+        Using d As New Dialogos(Dialogos.Carpeta(carpeta), OpcionesMasivas(alta, True), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores))
             Assert.Single((New ClsImagenFoto With {.PermiteImagen = True}).ImportarMasivamente())
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -83,32 +76,24 @@ Public Class ImportacionTests
     <Fact>
     Public Sub ImportacionMasivaFallidaDeshaceLasSubidas()
         Preparar()
-        Dim alta = DocumentosTests.Car("IMAGEN.CALIDAD", "ALTA")
+        Dim alta = Car("IMAGEN.CALIDAD", "ALTA")
         Prod("A1") : Prod("B2")
         Dim carpeta = CarpetaNueva(), almacen = CarpetaNueva()
         ImagenNueva(carpeta, "A1.png", 60, 40)
         ImagenNueva(carpeta, "B2.png", 30, 70)
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim puerto = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Dim exe = Path.Combine(RaizRepositorio, "stubs", "ServidorWeb", "bin", "Debug", "ServidorWeb.exe")
-        Using srv = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {puerto} ""{almacen}""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim url As String = Nothing
+        Using srv = ServidorWeb(almacen, url)
             Try
-                Dim listo = srv.StandardOutput.ReadLine()
-                Sql("INSERT INTO parametro (nombre, valor) VALUES ('USA WEBSERVICE FOTOS', '1'), ('URL WEBSERVICE FOTOS', @p0)", $"http://127.0.0.1:{puerto}/")
+                Sql("INSERT INTO parametro (nombre, valor) VALUES ('USA WEBSERVICE FOTOS', '1'), ('URL WEBSERVICE FOTOS', @p0)", url)
                 ' The audit log row, written after every upload, fails.
                 Sql("CREATE OR REPLACE FUNCTION t3_falla() RETURNS trigger LANGUAGE plpgsql AS $$ BEGIN RAISE EXCEPTION 'falla de prueba'; END $$;
                      CREATE TRIGGER t3_falla BEFORE INSERT ON log FOR EACH ROW EXECUTE PROCEDURE t3_falla()")
-                Dim aviso = ""
-                Using d As New Dialogos(Dialogos.Carpeta(carpeta), Opciones(alta), Sub(f)
-                                                                                   aviso = CStr(Campo(f, "msgbox_text"))
-                                                                                   f.DialogResult = DialogResult.OK
-                                                                               End Sub)
+                Using d As New Dialogos(Dialogos.Carpeta(carpeta), OpcionesMasivas(alta), Dialogos.Cerrar(DialogResult.OK))
                     Dim r = (New ClsImagenFoto With {.PermiteImagen = True}).ImportarMasivamente()
                     Assert.Equal(0, d.Pendientes)
+                    Assert.StartsWith("MessageBoxForm: ", d.Vistos(2))
+                    Assert.Contains("falla de prueba", d.Vistos(2))
                 End Using
-                Assert.Contains("falla de prueba", aviso)
                 Assert.Equal(0L, Sql("SELECT count(*) FROM foto"))
                 Assert.Empty(Directory.GetFiles(almacen, "*", SearchOption.AllDirectories))
             Finally
@@ -122,9 +107,9 @@ Public Class ImportacionTests
     <Fact>
     Public Sub ImportacionMasivaDeDocumentosDeClientes()
         Preparar()
-        Dim dni = DocumentosTests.Car("DOCUMENTO CLIENTE", "DNI")
+        Dim dni = Car("DOCUMENTO CLIENTE", "DNI")
         Dim ent As New entidad With {.apellido = "PEREZ", .nombre = "JUAN", .nro_documento = "123"}
-        ent.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ent.Insert(Conn, Nothing)
         Dim carpeta = CarpetaNueva(), errores = Path.Combine(CarpetaNueva(), "errores.txt")
         File.WriteAllText(Path.Combine(carpeta, "123.pdf"), "%PDF-1.4")
         ImagenNueva(carpeta, "123_dorso.png")
@@ -132,7 +117,7 @@ Public Class ImportacionTests
         File.WriteAllText(Path.Combine(carpeta, "123.txt"), "ignorado")
         Dim frm As New FrmImportacionMasivaPDF
         frm.Show()
-        Using d As New Dialogos(Dialogos.Carpeta(carpeta), DocumentosTests.Opciones(dni), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores), Dialogos.Cerrar(DialogResult.Yes))
+        Using d As New Dialogos(Dialogos.Carpeta(carpeta), Opciones(dni), Dialogos.Cerrar(DialogResult.OK), Dialogos.Archivos(errores), Dialogos.Cerrar(DialogResult.Yes))
             Control(Of Button)(frm, "btnImportacionMasiva").PerformClick()
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -169,7 +154,7 @@ Public Class ImportacionTests
     <Fact>
     Public Sub ProductosFiltradosPorMarcaCodigoCaracteristicaTamanioYFecha()
         Preparar()
-        Dim alta = DocumentosTests.Car("IMAGEN.CALIDAD", "ALTA")
+        Dim alta = Car("IMAGEN.CALIDAD", "ALTA")
         Dim r1 = Rubro("R1")
         Dim p1 = Prod("P1", r1.id, 5), p2 = Prod("P2", r1.id, 5), p3 = Prod("P3", r1.id, 6)
         Foto(p1, 100, 50, Date.Today, alta)

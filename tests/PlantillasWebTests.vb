@@ -5,13 +5,12 @@ Public Class PlantillasWebTests
 
     ''' <summary>A greeting of category CUMPLE with its variables, sent to the client PEREZ ANA.</summary>
     Private Function Saludo() As salutacion_linea
-        Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim cli As New entidad With {.apellido = "PEREZ", .nombre = "ANA", .nro_documento = "123"}
-        cli.Insert(conn, Nothing)
+        cli.Insert(Conn, Nothing)
         Dim s As New salutacion With {.asunto = "Cumple", .Salutacion_categoria = "CUMPLE"}
-        s.Insert(conn, Nothing)
+        s.Insert(Conn, Nothing)
         Dim sl As New salutacion_linea With {.salutacion_id = s.id, .cliente_id = cli.id}
-        sl.Insert(conn, Nothing)
+        sl.Insert(Conn, Nothing)
         Sql("INSERT INTO parametro (nombre, valor) VALUES (@p0, @p1)", "VARIABLES SALUTACION CUMPLE", "AyN=NOMBRE Y APELLIDO|nro_documento=DOCUMENTO")
         Return sl
     End Function
@@ -20,7 +19,7 @@ Public Class PlantillasWebTests
     Public Sub EditorDePlantilla()
         Preparar()
         Dim sl = Saludo()
-        Dim f = T2Foto(0, "fondo.png", T2Png(600, 450, Color.White), 1, sl.salutacion_id)
+        Dim f = FotoNueva(New foto With {.salutacion_id = sl.salutacion_id, .nro_orden = 1}, "fondo.png", Png(600, 450, Color.White))
         Dim frm As New FrmImgEdit(f, True, sl)
         frm.Show()
         Esperar()
@@ -56,9 +55,11 @@ Public Class PlantillasWebTests
         Assert.Equal(14.0F, lbl.Font.SizeInPoints)
         Assert.Equal(Color.Red.ToArgb, lbl.ForeColor.ToArgb)
         ' Align and remove from the label's own menu.
-        T2Menu(frm, "btnCentrar", "_cmtLbl", lbl).PerformClick()
+        AbrirMenu(frm, menu:="cmtLbl", origen:=lbl)
+        Item(frm, "btnCentrar").PerformClick()
         Assert.Equal(ContentAlignment.BottomCenter, lbl.TextAlign)
-        T2Menu(frm, "btnQuitarLbl", "_cmtLbl", doc).PerformClick()
+        AbrirMenu(frm, menu:="cmtLbl", origen:=doc)
+        Item(frm, "btnQuitarLbl").PerformClick()
         Assert.False(panel.Controls.Contains(doc))
         ' Preview hides the labels (their text is drawn), a second click brings them back.
         Dim preview = CType(Campo(frm, "_btnPreview"), ToolStripButton)
@@ -66,10 +67,7 @@ Public Class PlantillasWebTests
         Assert.False(lbl.Visible OrElse panel.Controls.Contains(lbl))
         preview.PerformClick()
         Assert.True(lbl.Visible AndAlso panel.Controls.Contains(lbl))
-        Using d As New Dialogos(Sub(c)
-                                    Control(Of TextBox)(c, "txtValor").Text = "www.ejemplo.com"
-                                    Dialogos.Pulsar("btnAceptar")(c)
-                                End Sub)
+        Using d As New Dialogos(Dialogos.Escribir("www.ejemplo.com"))
             CType(Campo(frm, "_btnUrl"), ToolStripButton).PerformClick()
             Assert.Equal(0, d.Pendientes)
         End Using
@@ -94,8 +92,8 @@ Public Class PlantillasWebTests
     Public Sub PlantillaConLosDatosDelCliente()
         Preparar()
         Dim sl = Saludo()
-        Dim fondo = T2Png(300, 200, Color.White)
-        Dim f = T2Foto(0, "fondo.png", fondo, 1, sl.salutacion_id)
+        Dim fondo = Png(300, 200, Color.White)
+        Dim f = FotoNueva(New foto With {.salutacion_id = sl.salutacion_id, .nro_orden = 1}, "fondo.png", fondo)
         Dim familia = FontFamily.GenericSansSerif.Name
         f.json = JsonConvert.SerializeObject({New jsonImg With {.x = 150, .y = 50, .nombreVariable = "NOMBRE Y APELLIDO", .font_size = 12, .fontfamily = familia,
                                                                 .font_bold = True, .font_color = Color.Red.ToArgb, .alienacion = CStr(CInt(ContentAlignment.BottomCenter))}})
@@ -138,27 +136,12 @@ Public Class PlantillasWebTests
     Public Sub FotosGuardadasEnElWebService()
         Preparar()
         Dim carpeta = CarpetaNueva()
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim puerto = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Dim exe = Path.Combine(RaizRepositorio, "stubs", "ServidorWeb", "bin", "Debug", "ServidorWeb.exe")
-        Dim srv = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {puerto} ""{carpeta}""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim url As String = Nothing
+        Dim srv = ServidorWeb(carpeta, url)
         Try
-            For i = 1 To 100
-                Try
-                    Using c As New Net.Sockets.TcpClient("127.0.0.1", puerto)
-                    End Using
-                    Exit For
-                Catch ex As Net.Sockets.SocketException
-                    Threading.Thread.Sleep(100)
-                End Try
-            Next
-            Sql("INSERT INTO parametro (nombre, valor) VALUES ('USA WEBSERVICE FOTOS', '1'), ('URL WEBSERVICE FOTOS', @p0)", $"http://127.0.0.1:{puerto}/")
-            Dim p = T2Producto()
-            Dim frm As New FrmImagenes(False, True)
-            frm.CargarImagenes(p)
-            frm.Show()
+            Sql("INSERT INTO parametro (nombre, valor) VALUES ('USA WEBSERVICE FOTOS', '1'), ('URL WEBSERVICE FOTOS', @p0)", url)
+            Dim p = Prod("A1")
+            Dim frm = Galeria(p)
             ' Saved: the row keeps no bytes, the service has the picture and the file.
             Using d As New Dialogos(Dialogos.Archivos(ImagenNueva(CarpetaNueva(), "w.png", 50, 20)), Dialogos.Cerrar(DialogResult.OK))
                 Control(Of Button)(frm, "btnImportar").PerformClick()
@@ -176,9 +159,10 @@ Public Class PlantillasWebTests
             Dim tile = Controles(frm).OfType(Of PictureBox).Single(Function(x) TypeOf x.Tag Is foto)
             Assert.Equal(New Size(50, 20), tile.Image.Size)
             ' Deleted: the row and both files are gone.
-            CType(Controles(frm).OfType(Of CheckBox).Single(Function(x) TypeOf x.Tag Is foto), CheckBox).Checked = True
+            Marcar(frm, id)
+            AbrirMenu(frm)
             Using d As New Dialogos(Dialogos.Cerrar(DialogResult.Yes), Dialogos.Cerrar(DialogResult.OK))
-                T2Menu(frm, "btnEliminarFoto").PerformClick()
+                Item(frm, "btnEliminarFoto").PerformClick()
                 Assert.Equal(0, d.Pendientes)
             End Using
             Assert.Equal(0L, CLng(Sql("SELECT count(*) FROM foto")))

@@ -25,10 +25,8 @@ Namespace AForge.Video.DirectShow
         Private detener As Boolean
 
         Public Sub New(deviceMoniker As String)
-            Source = deviceMoniker
         End Sub
 
-        Public ReadOnly Property Source As String
         Public Event NewFrame As NewFrameEventHandler
 
         Public Sub Start()

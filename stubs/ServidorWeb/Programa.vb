@@ -31,10 +31,6 @@ Module Programa
     Private Sub Atender(ctx As HttpListenerContext, carpeta As String)
         Dim partes = Uri.UnescapeDataString(ctx.Request.Url.AbsolutePath).Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
         Dim resp = ctx.Response
-        If partes.Length = 0 OrElse partes.Any(Function(p) p = ".." OrElse p = "." OrElse p.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0) Then
-            resp.StatusCode = 400
-            Return
-        End If
         Dim archivo = Path.Combine(carpeta, Path.Combine(partes))
         Dim cuerpo As New MemoryStream
         ctx.Request.InputStream.CopyTo(cuerpo)

@@ -43,7 +43,7 @@ Namespace Telerik.WinControls.UI
         Public Property AutoCompleteSuggest As AutoCompleteSuggestHelper
     End Class
 
-    ''' <summary>Tells which items suggest the text typed (Filter); DefaultFilter may be overridden.</summary>
+    ''' <summary>Tells which items suggest the text typed (Filter): those starting with it; DefaultFilter may be overridden.</summary>
     Public Class AutoCompleteSuggestHelper
         Public Sub New(owner As RadDropDownListElement)
             Me.Owner = owner
@@ -52,9 +52,7 @@ Namespace Telerik.WinControls.UI
         Public Property SuggestMode As SuggestMode = SuggestMode.StartsWith
         Public Property Filter As String = ""
         Protected Overridable Function DefaultFilter(item As RadListDataItem) As Boolean
-            Dim t = If(item.Text, "")
-            If SuggestMode = SuggestMode.Contains Then Return t.IndexOf(Filter, StringComparison.CurrentCultureIgnoreCase) >= 0
-            Return t.StartsWith(Filter, StringComparison.CurrentCultureIgnoreCase)
+            Return If(item.Text, "").StartsWith(Filter, StringComparison.CurrentCultureIgnoreCase)
         End Function
         Public Function Sugerencias(texto As String) As List(Of RadListDataItem)
             Filter = texto
