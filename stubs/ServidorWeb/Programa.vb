@@ -1,5 +1,5 @@
 ' Stand-in for the two web services that modWebServices calls: the photo web service (ClsFoto,
-' pictures at fotos/ID and files at archivos/ID) and the Delimart web-sales API (api_delimart,
+' pictures at fotos/ID and files at archivos/ID) and the web-sales API (api_delimart,
 ' products POSTed as JSON to productos). Usage: ServidorWeb PORT FOLDER; listens only on 127.0.0.1.
 ' Every URL path is a file under FOLDER: PUT stores the body, POST appends the body as one line
 ' (so GET productos lists the products received), GET returns the file or 404, DELETE removes it.
