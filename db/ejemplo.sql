@@ -36,7 +36,8 @@ INSERT INTO caracteristica (id, tipo, descripcion, cardinalidad, orden, adiciona
     (10, 'ORDEN.CARACTERISTICA', 'DESPUES', 'UNO', 2, '');
 
 INSERT INTO salutacion (id, asunto, salutacion_categoria) VALUES (1, 'FELIZ CUMPLEAÑOS', 'CUMPLEAÑOS');
-INSERT INTO salutacion_linea (id, salutacion_id, cliente_id) VALUES (1, 1, 1);
+-- Line 1 is the client's (rendered with the client's values); line 2 has no client (the template is edited with it).
+INSERT INTO salutacion_linea (id, salutacion_id, cliente_id) VALUES (1, 1, 1), (2, 1, 0);
 
 -- 1: the greeting's template (one variable placed), 2: a photo of P001, 3: a document of the client,
 -- 4: a document of the procedure, 5: a photo of the work order.

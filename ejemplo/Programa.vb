@@ -6,8 +6,8 @@ Imports modImagenes
 ''' MODIMAGENES_DB, the sample administrator as user), loads the owner named on the command line
 ''' and shows the module's screen for it.
 ''' </summary>
-Module Programa
-    Private Const Uso As String = "Uso: Ejemplo producto ID | rubro ID | entidad ID | tramite ID | orden ID | caracteristicas | importacion | importar-imagenes | captura | firma | plantilla FOTO LINEA"
+Public Module Programa
+    Private Const Uso As String = "Uso: Ejemplo producto ID [DESTINO] | rubro ID | entidad ID | tramite ID | orden ID | caracteristicas | importacion | importar-imagenes | captura | firma | plantilla FOTO LINEA"
 
     <STAThread>
     Sub Main(args As String())
@@ -20,8 +20,10 @@ Module Programa
         Dim id = If(args.Length > 1, CInt(args(1)), 0)
         Select Case args(0).ToLower
             Case "producto"
-                Dim frm As New FrmImagenes(False, True, "IMAGEN.", True, True, True, True)
+                Dim frm As New FrmImagenes(False, True, "IMAGEN.", True, True, True, args.Length > 2)
                 frm.CargarImagenes(Cargar(New producto, id))
+                ' Copying: the chosen photos, read again from the table, become new rows of product DESTINO.
+                AddHandler frm.ImagenesCopiadas, Sub(l) Call New ClsImagenFoto().AgregarFotosAProducto(Cargar(New producto, CInt(args(2))), l.Select(Function(f) Cargar(New foto, f.id)).ToList)
                 Application.Run(frm)
             Case "rubro"
                 Dim frm As New FrmImagenes(False, True, "IMAGEN.", True)
@@ -32,7 +34,7 @@ Module Programa
             Case "tramite"
                 Application.Run(New FrmImagenesTramiteAdm(Cargar(New tramite, id), True))
             Case "orden"
-                Application.Run(New FrmImagenesOrden(Cargar(New orden, id), False, True, "ORDEN.CARACTERISTICA", True, True))
+                Application.Run(New FrmImagenesOrden(Cargar(New orden, id), False, True, "ORDEN.", True, True))
             Case "caracteristicas"
                 Application.Run(New FrmCaracteristica(False, "ORDEN, COLOR, IMAGEN, RECORDATORIO, DETALLE, CAMPOS, GRUPO, AUTORIZACION", "", "", ""))
             Case "importacion"
@@ -47,7 +49,9 @@ Module Programa
                 If frm.ShowDialog = DialogResult.OK Then Console.WriteLine("Firma de " & frm.aclaracion)
             Case "plantilla"
                 Dim linea = Cargar(New salutacion_linea, CInt(args(2)))
-                Application.Run(New FrmImgEdit(Cargar(New foto, id), True, linea))
+                Dim plantilla = Cargar(New foto, id)
+                ' The editor leaves the layout in the photo's json; the host stores it.
+                If New FrmImgEdit(plantilla, True, linea).ShowDialog = DialogResult.OK Then plantilla.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
             Case Else
                 Console.WriteLine(Uso)
         End Select

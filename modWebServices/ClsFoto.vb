@@ -47,7 +47,12 @@ Public Class ClsFoto
         Dim url = UrlWebService() & If(real, "archivos/", "fotos/")
         For Each f In lst.ToList()
             If f.id = 0 Then Continue For
-            Dim b = Pedir(url & f.id, "GET", Nothing)
+            Dim b As Byte() = Nothing
+            Try
+                b = Pedir(url & f.id, "GET", Nothing)
+            Catch ex As WebException When Not real
+                ' A picture that can't be fetched is left as it is; the screen goes on.
+            End Try
             If b Is Nothing Then Continue For
             If real Then f.fotoReal = b Else f.foto = b
         Next

@@ -92,8 +92,6 @@ Public Class ClsCaracteristica
 
             sctP.Width = tlyPnl.Width - 30
 
-            tlyPnl.Controls.Add(sctP)
-
             Dim lbl As New Label
             Dim cbx As Telerik.WinControls.UI.RadCheckedDropDownList
 
@@ -179,6 +177,9 @@ Public Class ClsCaracteristica
                 cb = Nothing
             End If
 
+            ' Added once its controls are sized from its panels: under Mono a container in the
+            ' FlowLayoutPanel of a form not yet shown reports its panels 0 pixels wide.
+            tlyPnl.Controls.Add(sctP)
             'colocar los campos adicionales
 
             'por cada caracteristica que tenga campos adicionales, agregarlos abajo
@@ -195,10 +196,6 @@ Public Class ClsCaracteristica
 
                     sctC.Width = sctP.Width
                     sctC.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
-                    ' Stays hidden until its value is chosen in the main dropdown.
-                    sctC.Visible = False
-
-                    tlyPnl.Controls.Add(sctC)
 
                     Dim lblA As New Label
 
@@ -290,6 +287,11 @@ Public Class ClsCaracteristica
                             sctC.Height = cbxC.Height
                             top += cbxC.Height + jump
                     End Select
+
+                    ' Stays hidden until its value is chosen in the main dropdown.
+                    sctC.Visible = False
+
+                    tlyPnl.Controls.Add(sctC)
                 Next
 
             Next

@@ -438,7 +438,7 @@ Public Class ClsImagenFoto : Inherits ClsMain
 
     Public Function SolicitarCaracteristicasImagenes() As List(Of caracteristica)
         Dim lstCar As New List(Of caracteristica)
-        Dim frmCar As New FrmCaracteristicasDinam("IMAGEN", lstCar, ClsVariablesSesion.Instancia) With {.Height = 300}
+        Dim frmCar As New FrmCaracteristicasDinam("IMAGEN.", lstCar, ClsVariablesSesion.Instancia) With {.Height = 300}
         frmCar.ShowDialog()
         lstCar = frmCar.getCaracteristicasSeleccionadas
         Return lstCar

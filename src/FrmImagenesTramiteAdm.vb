@@ -241,7 +241,7 @@ Public Class FrmImagenesTramiteAdm
 
     Private Sub btnModificarCaracteristicas_Click(sender As Object, e As EventArgs) Handles btnModificarCaracteristicas.Click
         ' The grid and panel are redrawn only when ModificarCaracteristicas returns True.
-        If Me.Cls.ModificarCaracteristicas(Me.Cls.Foto, Me.frmImg.tipoCar, False, True) Then
+        If Me.Cls.ModificarCaracteristicas(Me.Cls.Foto, Me.frmImg.tipoCar, Me.persistir, True) Then
             MostrarFotos()
             Me.frmImg.DibujarImagenes()
         End If

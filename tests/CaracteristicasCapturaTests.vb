@@ -369,6 +369,14 @@ Public Class CaracteristicasCapturaTests
         Assert.Equal({alta.id, rojo.id, verde.id}, elegidas.Select(Function(c) c.id).OrderBy(Function(i) i))
         Assert.Equal("nueva", elegidas.Find(Function(c) c.id = alta.id).getAdicional("vnota"))
         frm.Dispose()
+
+        ' The public call asks for the image characteristics in the same dialog and returns the choice.
+        Using d As New Dialogos(Sub(f)
+                                    Controles(f).OfType(Of ComboBox).Single.SelectedValue = baja.id
+                                    f.Close()
+                                End Sub)
+            Assert.Equal({baja.id}, New ClsImagenFoto().SolicitarCaracteristicasImagenes().Select(Function(c) c.id))
+        End Using
     End Sub
 
     <Fact>

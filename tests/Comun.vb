@@ -182,6 +182,28 @@ Public Module Comun
         End While
     End Sub
 
+    ''' <summary>Runs the example's start with these arguments, as the host does; en gets its screen (of type T) once
+    ''' it shows, and closes it. What en throws is thrown here.</summary>
+    Public Sub Arrancar(Of T As Form)(en As Action(Of T), ParamArray args As String())
+        Dim fallo As Exception = Nothing
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                                 If f Is Nothing Then Return
+                                 tmr.Stop()
+                                 Try
+                                     en(f)
+                                 Catch ex As Exception
+                                     fallo = ex
+                                     f.Close()
+                                 End Try
+                             End Sub
+        tmr.Start()
+        Global.Ejemplo.Programa.Main(args)
+        tmr.Dispose()
+        If fallo IsNot Nothing Then Throw fallo
+    End Sub
+
     ''' <summary>Closes every open form but the ones given.</summary>
     Public Sub CerrarFormularios()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
@@ -207,6 +229,8 @@ Public Class Dialogos
         For Each a In acciones
             respuestas.Enqueue(a)
         Next
+        ' Forms already open (a screen shown as a dialog) are not among the answered ones.
+        tratados.UnionWith(Application.OpenForms.Cast(Of Form))
         tmr.Start()
     End Sub
 
@@ -222,7 +246,13 @@ Public Class Dialogos
             If f.Modal AndAlso f.Visible AndAlso Not tratados.Contains(f) Then
                 tratados.Add(f)
                 Vistos.Add(f.GetType.Name & ": " & f.Text & ": " & If(Campo(f, "msgbox_text"), String.Join(" ", Controles(f).OfType(Of Label).Select(Function(l) l.Text))))
-                respuestas.Dequeue()(f)
+                Try
+                    respuestas.Dequeue()(f)
+                Catch ex As Exception
+                    ' A dialog that can't be answered is closed, so that its test fails instead of hanging.
+                    Vistos.Add("Error: " & ex.Message)
+                    f.Close()
+                End Try
                 Return
             End If
         Next

@@ -197,6 +197,14 @@ Public Class DocumentosTests
         Assert.Equal("#2", lbl.Text)
         Assert.Equal(2, galeria.Controls.Count)
 
+        ' Its type changed through "Datos adicionales" is saved, as the screen saves.
+        Elegir(dgv, f1.id)
+        Using d As New Dialogos(Opciones(plano))
+            Item(frm, "btnModificarCaracteristicas").PerformClick()
+            Assert.Equal(0, d.Pendientes)
+        End Using
+        Assert.Equal(plano.id, CInt(Sql("SELECT caracteristica_id FROM foto_caracteristica WHERE foto_id = @p0", f1.id)))
+
         ' Retire the new one: saved, then only listed under "Dadas de baja" / "Todas".
         Elegir(dgv, nuevo)
         Using d As New Dialogos(Dialogos.Cerrar(DialogResult.Yes), Dialogos.Cerrar(DialogResult.OK))
@@ -214,37 +222,46 @@ Public Class DocumentosTests
     <Fact>
     Public Sub ImagenesOrdenConAutorizacion()
         Preparar()
+        Car("ORDEN.CARACTERISTICA", "ANTES")
+        Dim despues = Car("ORDEN.CARACTERISTICA", "DESPUES", orden:=2)
         Dim ord As New orden With {.nro_orden = 77}
         ord.Insert(Conn, Nothing)
-        Dim frm As New FrmImagenesOrden(ord, False, True, "ORDEN.CARACTERISTICA", True, True)
-        frm.Show()
-        Esperar()
-        Dim btn = Control(Of Button)(frm, "btnImportar"), galeria = Control(Of FlowLayoutPanel)(frm, "flpImagenes")
         Const Aut = "SELECT autorizado FROM usuario_autorizado WHERE usuario = 'admin' AND nombre = 'OPERAR IMAGENES ORDENES DE TRABAJO'"
-        ' Refused: the authorization is unknown yet, so it is stored refused and no file is asked for.
-        Using d As New Dialogos(Dialogos.Cerrar(DialogResult.OK))
-            btn.PerformClick()
-            Assert.Equal(0, d.Pendientes)
-            Assert.StartsWith("MessageBoxForm: Autorización", d.Vistos(0))
-        End Using
-        Assert.Equal(False, Sql(Aut))
-        ' Granted: the chosen image is saved for the order.
-        Sql("UPDATE usuario_autorizado SET autorizado = true")
-        Using d As New Dialogos(Dialogos.Archivos(ImagenNueva(CarpetaNueva(), "motor.png")))
-            btn.PerformClick()
-            Assert.Equal(0, d.Pendientes)
-        End Using
-        Assert.Equal(1L, Sql("SELECT count(*) FROM foto WHERE orden_id = @p0 AND adicional LIKE '%motor.png%'", ord.id))
-        Assert.Equal(1, galeria.Controls.Count)
-        ' Refused again: the delete is not done.
-        Sql("UPDATE usuario_autorizado SET autorizado = false")
-        Controles(galeria).OfType(Of CheckBox).First.Checked = True
-        Using d As New Dialogos(Dialogos.Cerrar(DialogResult.OK))
-            Item(frm, "btnEliminarFoto").PerformClick()
-            Assert.Equal(0, d.Pendientes)
-            Assert.StartsWith("MessageBoxForm: Autorización", d.Vistos(0))
-        End Using
-        Assert.Equal(1L, Sql("SELECT count(*) FROM foto WHERE orden_id = @p0", ord.id))
-        frm.Close()
+        ' Through the example's start "orden ID".
+        Arrancar(Of FrmImagenesOrden)(
+            Sub(frm)
+                Dim btn = Control(Of Button)(frm, "btnImportar"), galeria = Control(Of FlowLayoutPanel)(frm, "flpImagenes")
+                ' Refused: the authorization is unknown yet, so it is stored refused and no file is asked for.
+                Using d As New Dialogos(Dialogos.Cerrar(DialogResult.OK))
+                    btn.PerformClick()
+                    Assert.Equal(0, d.Pendientes)
+                    Assert.StartsWith("MessageBoxForm: Autorización", d.Vistos(0))
+                End Using
+                Assert.Equal(False, Sql(Aut))
+                ' Granted: the chosen image is saved for the order.
+                Sql("UPDATE usuario_autorizado SET autorizado = true")
+                Using d As New Dialogos(Dialogos.Archivos(ImagenNueva(CarpetaNueva(), "motor.png")))
+                    btn.PerformClick()
+                    Assert.Equal(0, d.Pendientes)
+                End Using
+                Assert.Equal(1L, Sql("SELECT count(*) FROM foto WHERE orden_id = @p0 AND adicional LIKE '%motor.png%'", ord.id))
+                Assert.Equal(1, galeria.Controls.Count)
+                ' Its characteristic: ANTES or DESPUES are offered, the choice is saved.
+                Controles(galeria).OfType(Of CheckBox).First.Checked = True
+                Using d As New Dialogos(Opciones(despues))
+                    Item(frm, "btnModificarCaracteristicas").PerformClick()
+                    Assert.Equal(0, d.Pendientes)
+                End Using
+                Assert.Equal(1L, Sql("SELECT count(*) FROM foto_caracteristica fc JOIN foto f ON f.id = fc.foto_id WHERE f.orden_id = @p0 AND fc.caracteristica_id = @p1", ord.id, despues.id))
+                ' Refused again: the delete is not done.
+                Sql("UPDATE usuario_autorizado SET autorizado = false")
+                Using d As New Dialogos(Dialogos.Cerrar(DialogResult.OK))
+                    Item(frm, "btnEliminarFoto").PerformClick()
+                    Assert.Equal(0, d.Pendientes)
+                    Assert.StartsWith("MessageBoxForm: Autorización", d.Vistos(0))
+                End Using
+                Assert.Equal(1L, Sql("SELECT count(*) FROM foto WHERE orden_id = @p0", ord.id))
+                frm.Close()
+            End Sub, "orden", CStr(ord.id))
     End Sub
 End Class

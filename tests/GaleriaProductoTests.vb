@@ -119,11 +119,15 @@ Public Class GaleriaProductoTests
                 Dim frm = Galeria(p)
                 Dim repetida = ImagenNueva(carpeta, "igual.png")
                 Dim nueva = ImagenNueva(carpeta, "P1_FRENTE.png", 50, 50)
-                Using d As New Dialogos(Dialogos.Archivos(repetida, nueva), OpcionesPeso(alta, "7"), Dialogos.Pulsar("btnNo"))
+                ' The CALIDAD list and its extra field are drawn at their widths, the dialog built before it shows.
+                Dim anchos As Integer() = Nothing
+                Dim visto = Sub(f As Form) anchos = {Controles(f).OfType(Of ComboBox).First(Function(x) Equals(x.Tag, alta.tipo)).Width, Peso(f, alta).Width}
+                Using d As New Dialogos(Dialogos.Archivos(repetida, nueva), OpcionesPeso(alta, "7", visto), Dialogos.Pulsar("btnNo"))
                     Control(Of Button)(frm, "btnImportar").PerformClick()
                     Assert.Equal(0, d.Pendientes)
                     Assert.StartsWith("FrmConfirmar: Confirmar: Se ha encontrado una imagen similar", d.Vistos(2))
                 End Using
+                Assert.True(anchos.Min > 0, String.Join(", ", anchos))
 
                 Dim ids = Fichas(frm).Select(Function(x) CType(x.Tag, foto).id).ToList
                 Assert.Equal(2, ids.Count)
@@ -309,18 +313,22 @@ Public Class GaleriaProductoTests
         Dim f1 = NuevaFoto(origen, 1, "Uno", alta, "5")
         Sql("UPDATE foto SET archivo=@p0 WHERE id=@p1", New Byte() {1, 2, 3}, f1.id)
         NuevaFoto(origen, 2)
-        Dim frm = Galeria(origen, copiar:=True)
-        Dim copiadas As List(Of foto) = Nothing
-        AddHandler frm.ImagenesCopiadas, Sub(l)
-                                             copiadas = l.ToList
-                                             Assert.True(New ClsImagenFoto().AgregarFotosAProducto(destino, l))
-                                         End Sub
-        Marcar(frm, f1.id)
-        Assert.True(AbrirMenu(frm))
-        Assert.True(Item(frm, "btnCopiarImagenes").Available)
-        Item(frm, "btnCopiarImagenes").PerformClick()
+        ' Through the example's start "producto ID DESTINO", whose handler copies into DESTINO.
+        Arrancar(Of FrmImagenes)(
+            Sub(frm)
+                Marcar(frm, f1.id)
+                Assert.True(AbrirMenu(frm))
+                Assert.True(Item(frm, "btnCopiarImagenes").Available)
+                Item(frm, "btnCopiarImagenes").PerformClick()
+                ' The gallery still acts on the source's rows: retiring the copied tile retires f1, not its copy.
+                Marcar(frm, f1.id)
+                Using d As New Dialogos(Dialogos.Cerrar(DialogResult.Yes), Dialogos.Cerrar(DialogResult.OK))
+                    Item(frm, "btnBajaFoto").PerformClick()
+                    Assert.Equal(0, d.Pendientes)
+                End Using
+                frm.Close()
+            End Sub, "producto", CStr(origen.id), CStr(destino.id))
 
-        Assert.Single(copiadas)
         Dim idCopia = CInt(Sql("SELECT id FROM foto WHERE producto_id=@p0", destino.id))
         Assert.NotEqual(f1.id, idCopia)
         Assert.Equal("Uno", Sql("SELECT observacion FROM foto WHERE id=@p0", idCopia))
@@ -329,6 +337,7 @@ Public Class GaleriaProductoTests
         Assert.Equal("{""campo_PESO"":""5""}", Sql("SELECT adicional FROM foto_caracteristica WHERE foto_id=@p0", idCopia))
         Assert.Equal(2, Contar("foto WHERE producto_id=@p0", origen.id))
         Assert.Equal(1, Contar("foto_caracteristica WHERE foto_id=@p0", f1.id))
+        Assert.Equal(f1.id.ToString, Sql("SELECT string_agg(id::text, ',') FROM foto WHERE fecha_baja IS NOT NULL").ToString)
     End Sub
 #End Region
 

@@ -20,63 +20,68 @@ Public Class PlantillasWebTests
         Preparar()
         Dim sl = Saludo()
         Dim f = FotoNueva(New foto With {.salutacion_id = sl.salutacion_id, .nro_orden = 1}, "fondo.png", Png(600, 450, Color.White))
-        Dim frm As New FrmImgEdit(f, True, sl)
-        frm.Show()
-        Esperar()
-        ' The variables of the greeting's category are offered; each one chosen becomes a label.
-        Dim agregar = CType(Campo(frm, "_btnAgregar"), ToolStripDropDownButton)
-        Assert.Equal({"NOMBRE Y APELLIDO", "DOCUMENTO"}, agregar.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text))
-        agregar.DropDownItems(0).PerformClick()
-        agregar.DropDownItems(1).PerformClick()
-        Dim panel = CType(Campo(frm, "_spcTodo"), SplitContainer).Panel2
-        Dim lbl = panel.Controls.OfType(Of Label).Single(Function(l) l.Text = "NOMBRE Y APELLIDO")
-        Dim doc = panel.Controls.OfType(Of Label).Single(Function(l) l.Text = "DOCUMENTO")
-        ' Drag: the label follows the mouse from where it was grabbed.
-        Dim inicio = lbl.Location
-        Cursor.Position = New Point(300, 300)
-        Llamar(lbl, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-        Cursor.Position = New Point(340, 320)
-        Llamar(CType(Campo(frm, "_picImagen"), PictureBox), "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 50, 60, 0))
-        Llamar(lbl, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-        Assert.Equal(New Point(inicio.X + 40, inicio.Y + 20), lbl.Location)
-        ' The format bar now edits the grabbed label.
-        Dim barra = CType(Campo(frm, "_UcBarraFormato1"), UC_BarraFormato.UCBarraFormato)
-        Assert.True(barra.Enabled)
-        barra.chkNegrita.Checked = True
-        barra.cbxTamanio.SelectedItem = "14"
-        Using d As New Dialogos(Sub(c)
-                                    CType(Campo(c, "owner"), ColorDialog).Color = Color.Red
-                                    c.DialogResult = DialogResult.OK
-                                End Sub)
-            barra.btnColor.PerformClick()
-            Assert.Equal(0, d.Pendientes)
-        End Using
-        Assert.True(lbl.Font.Bold)
-        Assert.Equal(14.0F, lbl.Font.SizeInPoints)
-        Assert.Equal(Color.Red.ToArgb, lbl.ForeColor.ToArgb)
-        ' Align and remove from the label's own menu.
-        AbrirMenu(frm, menu:="cmtLbl", origen:=lbl)
-        Item(frm, "btnCentrar").PerformClick()
-        Assert.Equal(ContentAlignment.BottomCenter, lbl.TextAlign)
-        AbrirMenu(frm, menu:="cmtLbl", origen:=doc)
-        Item(frm, "btnQuitarLbl").PerformClick()
-        Assert.False(panel.Controls.Contains(doc))
-        ' Preview hides the labels (their text is drawn), a second click brings them back.
-        Dim preview = CType(Campo(frm, "_btnPreview"), ToolStripButton)
-        preview.PerformClick()
-        Assert.False(lbl.Visible OrElse panel.Controls.Contains(lbl))
-        preview.PerformClick()
-        Assert.True(lbl.Visible AndAlso panel.Controls.Contains(lbl))
-        Using d As New Dialogos(Dialogos.Escribir("www.ejemplo.com"))
-            CType(Campo(frm, "_btnUrl"), ToolStripButton).PerformClick()
-            Assert.Equal(0, d.Pendientes)
-        End Using
+        ' Edited with a greeting line without a client, through the example's start "plantilla FOTO LINEA": the
+        ' host stores the photo when the editor returns OK.
+        Dim sinCliente As New salutacion_linea With {.salutacion_id = sl.salutacion_id}
+        sinCliente.Insert(Conn, Nothing)
+        Dim esperado As String() = Nothing
+        Arrancar(Of FrmImgEdit)(
+            Sub(frm)
+                ' The variables of the greeting's category are offered; each one chosen becomes a label.
+                Dim agregar = CType(Campo(frm, "_btnAgregar"), ToolStripDropDownButton)
+                Assert.Equal({"NOMBRE Y APELLIDO", "DOCUMENTO"}, agregar.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+                agregar.DropDownItems(0).PerformClick()
+                agregar.DropDownItems(1).PerformClick()
+                Dim panel = CType(Campo(frm, "_spcTodo"), SplitContainer).Panel2
+                Dim lbl = panel.Controls.OfType(Of Label).Single(Function(l) l.Text = "NOMBRE Y APELLIDO")
+                Dim doc = panel.Controls.OfType(Of Label).Single(Function(l) l.Text = "DOCUMENTO")
+                ' Drag: the label follows the mouse from where it was grabbed.
+                Dim inicio = lbl.Location
+                Cursor.Position = New Point(300, 300)
+                Llamar(lbl, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                Cursor.Position = New Point(340, 320)
+                Llamar(CType(Campo(frm, "_picImagen"), PictureBox), "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 50, 60, 0))
+                Llamar(lbl, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                Assert.Equal(New Point(inicio.X + 40, inicio.Y + 20), lbl.Location)
+                ' The format bar now edits the grabbed label.
+                Dim barra = CType(Campo(frm, "_UcBarraFormato1"), UC_BarraFormato.UCBarraFormato)
+                Assert.True(barra.Enabled)
+                barra.chkNegrita.Checked = True
+                barra.cbxTamanio.SelectedItem = "14"
+                Using d As New Dialogos(Sub(c)
+                                            CType(Campo(c, "owner"), ColorDialog).Color = Color.Red
+                                            c.DialogResult = DialogResult.OK
+                                        End Sub)
+                    barra.btnColor.PerformClick()
+                    Assert.Equal(0, d.Pendientes)
+                End Using
+                Assert.True(lbl.Font.Bold)
+                Assert.Equal(14.0F, lbl.Font.SizeInPoints)
+                Assert.Equal(Color.Red.ToArgb, lbl.ForeColor.ToArgb)
+                ' Align and remove from the label's own menu.
+                AbrirMenu(frm, menu:="cmtLbl", origen:=lbl)
+                Item(frm, "btnCentrar").PerformClick()
+                Assert.Equal(ContentAlignment.BottomCenter, lbl.TextAlign)
+                AbrirMenu(frm, menu:="cmtLbl", origen:=doc)
+                Item(frm, "btnQuitarLbl").PerformClick()
+                Assert.False(panel.Controls.Contains(doc))
+                ' Preview hides the labels (their text is drawn), a second click brings them back.
+                Dim preview = CType(Campo(frm, "_btnPreview"), ToolStripButton)
+                preview.PerformClick()
+                Assert.False(lbl.Visible OrElse panel.Controls.Contains(lbl))
+                preview.PerformClick()
+                Assert.True(lbl.Visible AndAlso panel.Controls.Contains(lbl))
+                Using d As New Dialogos(Dialogos.Escribir("www.ejemplo.com"))
+                    CType(Campo(frm, "_btnUrl"), ToolStripButton).PerformClick()
+                    Assert.Equal(0, d.Pendientes)
+                End Using
+                CType(Campo(frm, "_btnGuardar"), ToolStripButton).PerformClick()
+                esperado = {"NOMBRE Y APELLIDO", CStr(lbl.Left + 4), CStr(lbl.Top + 1), "14", "True", "512", CStr(Color.Red.ToArgb)}
+            End Sub, "plantilla", CStr(f.id), CStr(sinCliente.id))
+        f.Refresh()
         Assert.Equal("www.ejemplo.com", f.getAdicional("url_foto"))
-        CType(Campo(frm, "_btnGuardar"), ToolStripButton).PerformClick()
-        Assert.Equal(DialogResult.OK, frm.DialogResult)
         Dim j = JsonConvert.DeserializeObject(Of List(Of jsonImg))(f.json).Single
-        Assert.Equal({"NOMBRE Y APELLIDO", CStr(lbl.Left + 4), CStr(lbl.Top + 1), "14", "True", "512", CStr(Color.Red.ToArgb)},
-                     {j.nombreVariable, CStr(j.x), CStr(j.y), CStr(j.font_size), CStr(j.font_bold), j.alienacion, CStr(j.font_color)})
+        Assert.Equal(esperado, {j.nombreVariable, CStr(j.x), CStr(j.y), CStr(j.font_size), CStr(j.font_bold), j.alienacion, CStr(j.font_color)})
         ' Read-only preview: no tool bar, the client's values drawn instead of the labels.
         Dim vista As New FrmImgEdit(f, False, sl)
         vista.Show()
@@ -167,9 +172,18 @@ Public Class PlantillasWebTests
             End Using
             Assert.Equal(0L, CLng(Sql("SELECT count(*) FROM foto")))
             Assert.False(enWs.Any(Function(x) File.Exists(x)))
+            ' Service down: the upload fails, is undone and told; the screen goes on.
+            srv.Kill()
+            srv.WaitForExit()
+            Using d As New Dialogos(Dialogos.Archivos(ImagenNueva(CarpetaNueva(), "w.png")), Dialogos.Cerrar(DialogResult.OK), Dialogos.Cerrar(DialogResult.OK))
+                Control(Of Button)(frm, "btnImportar").PerformClick()
+                Assert.True(d.Pendientes = 1, String.Join(" / ", d.Vistos))
+                Assert.Contains("Error al guardar", d.Vistos(1))
+            End Using
+            Assert.Equal(0L, CLng(Sql("SELECT count(*) FROM foto")))
             frm.Close()
         Finally
-            srv.Kill()
+            If Not srv.HasExited Then srv.Kill()
             srv.WaitForExit()
         End Try
     End Sub
