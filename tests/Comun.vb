@@ -186,21 +186,21 @@ Public Module Comun
     ''' it shows, and closes it. What en throws is thrown here.</summary>
     Public Sub Arrancar(Of T As Form)(en As Action(Of T), ParamArray args As String())
         Dim fallo As Exception = Nothing
-        Dim tmr As New Timer With {.Interval = 50}
-        AddHandler tmr.Tick, Sub()
-                                 Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
-                                 If f Is Nothing Then Return
-                                 tmr.Stop()
-                                 Try
-                                     en(f)
-                                 Catch ex As Exception
-                                     fallo = ex
-                                     f.Close()
-                                 End Try
-                             End Sub
-        tmr.Start()
-        Global.Ejemplo.Programa.Main(args)
-        tmr.Dispose()
+        Using tmr As New Timer With {.Interval = 50}
+            AddHandler tmr.Tick, Sub()
+                                     Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                                     If f Is Nothing Then Return
+                                     tmr.Stop()
+                                     Try
+                                         en(f)
+                                     Catch ex As Exception
+                                         fallo = ex
+                                         f.Close()
+                                     End Try
+                                 End Sub
+            tmr.Start()
+            Global.Ejemplo.Programa.Main(args)
+        End Using
         If fallo IsNot Nothing Then Throw fallo
     End Sub
 
