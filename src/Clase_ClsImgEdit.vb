@@ -20,13 +20,13 @@ Public Class ClsImgEdit
         Get
             ' fotoReal is preferred, then foto, then the image_add resource. The setter writes
             ' only foto, so a stored fotoReal still wins on the next read.
-            Dim img = modFunciones.FuncUtiles.Bytes2Image(_foto.fotoReal)
-            If img Is Nothing Then img = modFunciones.FuncUtiles.Bytes2Image(_foto.foto)
+            Dim img = modFunciones.FuncUtiles.Bytes2Image(Foto.fotoReal)
+            If img Is Nothing Then img = modFunciones.FuncUtiles.Bytes2Image(Foto.foto)
             If img Is Nothing Then img = My.Resources.Resources.image_add
             Return img
         End Get
         Set(value As Image)
-            _foto.foto = modFunciones.FuncUtiles.Image2Bytes(value)
+            Foto.foto = modFunciones.FuncUtiles.Image2Bytes(value)
         End Set
     End Property
 
@@ -143,19 +143,22 @@ Public Class ClsImgEdit
                 Dim oStringFormat As New System.Drawing.StringFormat()
 
                 ' Alignment is relative to (x_img, y_img): Center centres the text on x_img, Near
-                ' starts there and Far ends there. The top of the text is always at y_img.
+                ' (left) starts there and Far (right) ends there. The top of the text is always at
+                ' y_img.
                 Select Case img.lblTexto.TextAlign
                     Case ContentAlignment.BottomCenter
                         oStringFormat.Alignment = StringAlignment.Center
                     Case ContentAlignment.BottomLeft
-                        oStringFormat.Alignment = StringAlignment.Far
-                    Case ContentAlignment.BottomRight
                         oStringFormat.Alignment = StringAlignment.Near
+                    Case ContentAlignment.BottomRight
+                        oStringFormat.Alignment = StringAlignment.Far
                     Case Else
                         oStringFormat.Alignment = StringAlignment.Center
                 End Select
 
                 g.DrawString(img.lblTexto.Text, img.lblTexto.Font, SolidBrush, img.x_img, img.y_img, oStringFormat)
+                SolidBrush.Dispose()
+                oStringFormat.Dispose()
             Next
             g.Dispose()
 

@@ -392,6 +392,13 @@ Public Class ClsCaracteristica
                         For Each car As caracteristica In DirectCast(sender, CheckedListBox).CheckedItems
                             MostrarCamposAdicionales(car, frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
                         Next
+                    ElseIf sender.GetType Is GetType(Telerik.WinControls.UI.RadCheckedDropDownList) Then
+                        ' The multiple-choice dropdown works the same way, over its checked items.
+                        OcultarCamposAdicionales(sender.tag, frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+
+                        For Each ckI As Telerik.WinControls.UI.RadCheckedListDataItem In DirectCast(sender, Telerik.WinControls.UI.RadCheckedDropDownList).CheckedItems
+                            MostrarCamposAdicionales(DirectCast(ckI.DataBoundItem, caracteristica), frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                        Next
                     End If
                 End If
             End If
@@ -528,10 +535,12 @@ Public Class ClsCaracteristica
                     If obj.tag.GetType Is GetType(String) Then
                         For i As Integer = 0 To cbx.Items.Count - 1
                             Dim inti As Integer = i
-                            ' Matching items are checked. Other items keep whatever check state
-                            ' they already had.
+                            ' Matching items are checked and the others cleared, so an earlier
+                            ' load leaves no stale checks.
                             If lstCaracteristicasSelec.Exists(Function(x) x.tipo = DirectCast(cbx, Control).Tag And x.id = DirectCast(cbx.Items(inti).DataBoundItem, caracteristica).id) Then
                                 cbx.Items(inti).Checked = True
+                            Else
+                                cbx.Items(inti).Checked = False
                             End If
                         Next
 

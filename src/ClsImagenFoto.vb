@@ -116,6 +116,8 @@ Public Class ClsImagenFoto : Inherits ClsMain
                 ' neither product nor category.
                 Dim fotoOriginal As New foto
                 Dim fila As Char = foto.EstadoFila
+                ' Decided again for each photo, so a new one does not make later ones log as new.
+                flagNueva = False
                 Select Case fila
                     Case "N"c, "U"c
                         ' fecha_alta is set only for rows not yet stored. An update keeps its
@@ -788,6 +790,7 @@ Public Class ClsImagenFoto : Inherits ClsMain
         For Each arch In lstArch
             Dim img = Image.FromFile(arch)
             Dim hash = img.PhysicalDimension.GetHashCode()
+            img.Dispose()
             Dim lstF = foto.FillListByHash(getConn, CStr(hash))
             If lstF.Count > 0 Then
                 Dim inicio As String = $"Se han encontrado {lstF.Count} imágenes similares"
@@ -943,6 +946,9 @@ Public Class ClsImagenFoto : Inherits ClsMain
             arch = File.Open(fileName, FileMode.Open)
         End If
         Dim f = CargarRegistroFoto(fileName, img, arch)
+        ' The file has been read into f, so it is released here.
+        If img IsNot Nothing Then img.Dispose()
+        If arch IsNot Nothing Then arch.Close()
         ' Owner precedence is order, entity, client by file name, salutation, the class's Tramite
         ' when its id is over 0, product, category, and finally product by file name.
         With f

@@ -41,10 +41,16 @@ Public Class ClsImgDinamica
                  Select New Point With {.X = x.x, .Y = x.y}).ToArray
         graph.FillPolygon(brush, p)
         ' Any text that runs past the 32x32 bounds is cut off.
+        Dim fuente As New Font("Arial", 8, FontStyle.Bold)
+        Dim negro As New SolidBrush(System.Drawing.Color.Black)
         graph.DrawString(Letra,
-        New Font("Arial", 8, FontStyle.Bold),
-        New SolidBrush(System.Drawing.Color.Black),
+        fuente,
+        negro,
         7, 7)
+        fuente.Dispose()
+        negro.Dispose()
+        brush.Dispose()
+        graph.Dispose()
 
         Return imageFile
     End Function

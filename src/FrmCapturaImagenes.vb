@@ -163,6 +163,8 @@ Public Class FrmCapturaImagenes
         btnFotoConfirmar.Visible = False
         pbxFotoNext.Enabled = True
         pbxFotoPrev.Enabled = True
+        pbxFotoNext.Visible = True
+        pbxFotoPrev.Visible = True
         MostrarFoto()
     End Sub
 

@@ -345,7 +345,8 @@ Public Class FrmCaracteristica
         btnNuevo.Enabled = valor
         btnModificar.Enabled = valor
         btnEliminar.Enabled = valor
-        ckbVisualizarImagen.Checked = False
+        ' Editing keeps the flag loaded from the row, so saving does not erase it.
+        If valor Then ckbVisualizarImagen.Checked = False
 
         gbxCaracteristica.Enabled = Not valor
 
@@ -704,6 +705,7 @@ Public Class FrmCaracteristica
             frmCar = ClsPermisos.loadForm(New FrmCaracteristica(modEntities.ClsVariablesSesion.Instancia, soloPrefijo), True)
         End If
         frmCar.ShowDialog()
+        frmCar.Dispose()
         ' Cleared because the nested form may have saved changes; the search below reads the list
         ' again.
         ClsEnumerados.Instancia.lstCaracteristica = Nothing

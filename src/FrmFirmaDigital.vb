@@ -122,16 +122,19 @@ Public Class FrmFirmaDigital
     End Sub
 
     Private Sub N1_Click(sender As Object, e As EventArgs) Handles N1.Click
+        bolígrafo.Dispose()
         bolígrafo = New Pen(Color.Black, 1.0F)
         bolígrafo.LineJoin = Drawing2D.LineJoin.Round
     End Sub
 
     Private Sub N2_Click(sender As Object, e As EventArgs) Handles N2.Click
+        bolígrafo.Dispose()
         bolígrafo = New Pen(Color.Black, 2.0F)
         bolígrafo.LineJoin = Drawing2D.LineJoin.Round
     End Sub
 
     Private Sub N3_Click(sender As Object, e As EventArgs) Handles N3.Click
+        bolígrafo.Dispose()
         bolígrafo = New Pen(Color.Black, 3.0F)
         bolígrafo.LineJoin = Drawing2D.LineJoin.Round
     End Sub
@@ -143,6 +146,14 @@ Public Class FrmFirmaDigital
 
     End Sub
 
+    Private Sub FrmFirmaDigital_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        ' Frees the cursor if F1 confined it to the canvas.
+        Cursor.Clip = New Rectangle()
+    End Sub
+
+    Private Sub FrmFirmaDigital_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If bolígrafo IsNot Nothing Then bolígrafo.Dispose()
+    End Sub
 
 
 End Class

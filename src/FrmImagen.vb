@@ -108,6 +108,8 @@ Public Class FrmImagen
                             Exit Sub
                         End If
                         pbxImagen.SizeMode = PictureBoxSizeMode.AutoSize
+                        ' The bitmap shown before is released; each call decodes a new one.
+                        If pbxImagen.Image IsNot Nothing Then pbxImagen.Image.Dispose()
                         pbxImagen.Image = bmp
                         pbxImagen.SizeMode = PictureBoxSizeMode.StretchImage
 
@@ -123,9 +125,11 @@ Public Class FrmImagen
                         Else 'Si el ancho es mayor que el alto, lo ajusto al ancho del panel
                             ' Landscape example: a 1600x900 bitmap in a 722x514 panel gets width
                             ' 722. Its height is 406.125, which becomes 406, and Top is (514 -
-                            ' 406) / 2 = 54. The width never exceeds the bitmap's own width.
+                            ' 406) / 2 = 54. The width never exceeds the bitmap's own width, nor
+                            ' the width whose height fills the panel: a 1000x900 bitmap there gets
+                            ' height 514 and width 571.
                             Dim porcentaje = bmp.Height / bmp.Width
-                            Dim anchoAUsar = Math.Min(pnlTodo.Width, bmp.Width)
+                            Dim anchoAUsar = Math.Min(Math.Min(pnlTodo.Width, bmp.Width), pnlTodo.Height / porcentaje)
                             pbxImagen.Width = anchoAUsar
                             pbxImagen.Height = anchoAUsar * porcentaje
                             pbxImagen.Left = 0
@@ -140,6 +144,7 @@ Public Class FrmImagen
                             Exit Sub
                         End If
                         pbxImagen.SizeMode = PictureBoxSizeMode.CenterImage
+                        If pbxImagen.Image IsNot Nothing Then pbxImagen.Image.Dispose()
                         pbxImagen.Image = bmp
                         pbxImagen.Size = pnlTodo.Size
                         pbxImagen.Location = New Point(0, 0)

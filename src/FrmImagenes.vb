@@ -702,19 +702,22 @@ Public Class FrmImagenes
 
     ''' <summary>
     ''' Requires exactly one selected photo. It sets Cls.Foto, which btnMover_Click later reads as
-    ''' the origin, and lists the positions of photos with the same owner, orden and entidad, with
-    ''' the photo's own position disabled.
+    ''' the origin, and lists the positions of the shown photos with the same owner, orden and
+    ''' entidad, with the photo's own position disabled.
     ''' </summary>
     Private Sub btnMover_DropDownOpening(sender As Object, e As EventArgs) Handles btnMover.DropDownOpening
         If getFotosSeleccionadas().Count = 1 Then
             btnMover.DropDownItems.Clear()
             Cls.Foto = getFotosSeleccionadas().First
+            ' Only the positions the filter shows are offered, as numbered by DibujarImagenes.
+            Dim baja As Nullable(Of Boolean) = cbxBaja.SelectedValue
 
             If Cls.Producto.id > 0 Then
                 For Each foto In (From x In Cls.lstFotosTodas
                                   Where x.producto_id = Cls.Foto.producto_id And
                                       x.orden_id = Cls.Foto.orden_id And
-                                      x.entidad_id = Cls.Foto.entidad_id
+                                      x.entidad_id = Cls.Foto.entidad_id AndAlso
+                                      (If(baja IsNot Nothing, x.vBaja = baja, True)) AndAlso x.EstadoFila <> "D"
                                   Order By x.nro_orden).ToList
 
                     Dim menu As New ToolStripMenuItem
@@ -729,7 +732,8 @@ Public Class FrmImagenes
                 For Each foto In (From x In Cls.lstFotosTodas
                                   Where x.rubro_id = Cls.Foto.rubro_id And
                                       x.orden_id = Cls.Foto.orden_id And
-                                      x.entidad_id = Cls.Foto.entidad_id
+                                      x.entidad_id = Cls.Foto.entidad_id AndAlso
+                                      (If(baja IsNot Nothing, x.vBaja = baja, True)) AndAlso x.EstadoFila <> "D"
                                   Order By x.nro_orden).ToList
 
                     Dim menu As New ToolStripMenuItem
@@ -940,7 +944,7 @@ Public Class FrmImagenes
     ''' gives "Peso". An empty remainder does nothing.
     ''' </summary>
     Private Sub btnModCampoAdicional_Click(sender As Object, e As EventArgs)
-        If sender.tag IsNot Nothing AndAlso sender.tag.GetType Is GetType(caracteristica) Then
+        If sender.tag IsNot Nothing AndAlso sender.tag.GetType Is GetType(foto_caracteristica) Then
             Dim fotoCarac As foto_caracteristica = sender.tag
             Dim posi As Integer = CType(sender, ToolStripButton).Name.IndexOf("btn")
             If posi > -1 Then
@@ -1019,9 +1023,10 @@ Public Class FrmImagenes
             Dim origen As Integer = Cls.Foto.nro_orden
             ' The query is turned into a list before the loop starts, so the loop follows the old
             ' order even while nro_orden is being rewritten. numero tracks the old position and
-            ' drops back by one once the moved photo has been passed. The loop runs over every
-            ' photo in lstFotosTodas, so that list must hold a single numbering sequence.
-            For Each foto In (From x In Cls.lstFotosTodas Order By x.nro_orden).ToList
+            ' drops back by one once the moved photo has been passed. The loop runs over the
+            ' photos the filter shows, the ones DibujarImagenes numbered; hidden ones keep theirs.
+            Dim baja As Nullable(Of Boolean) = cbxBaja.SelectedValue
+            For Each foto In (From x In Cls.lstFotosTodas Where (If(baja IsNot Nothing, x.vBaja = baja, True)) AndAlso x.EstadoFila <> "D" Order By x.nro_orden).ToList
                 ' Photos numbered below both the origin and the target keep their number. Every
                 ' photo from the lower of the two onward is rewritten and marked "U".
                 If foto.nro_orden >= origen Or foto.nro_orden >= nuevoUbicacion Then

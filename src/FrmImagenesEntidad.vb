@@ -108,9 +108,9 @@ Public Class FrmImagenesEntidad
 
             If Cls.ImportarImagenesEntidad(Cls.Entidad, persistir, tipoCar, conciliado) Then
 
-                ' The visualizacion filter is not applied here, so after an import lstFotosTodas
-                ' holds every photo of this type.
-                Cls.lstFotosTodas = getFotosEntidad()
+                ' The visualizacion filter is applied as on load, so after an import lstFotosTodas
+                ' holds the photos of this type that it lets through.
+                Cls.lstFotosTodas = getFotosEntidad().FindAll(Function(x) visualizacion Is Nothing OrElse x.conciliado = CBool(visualizacion))
 
                 If persistir Then
                     Call Cls.RefrescarObjetos(Cls.Entidad)

@@ -166,8 +166,9 @@ Partial Public Class FrmImagenesEntidadAdm
             frmImg.visualizacion = Nothing
         End If
         frmImg.FrmImagenesLoad()
-        ' The controls of the preview form are moved into Panel2 of this window.
-        For Each ctrl In frmImg.Controls
+        ' The controls of the preview form are moved into Panel2 of this window, over a copy
+        ' because each Add takes the control out of frmImg.Controls.
+        For Each ctrl In frmImg.Controls.Cast(Of Control).ToList
             spcTodo.Panel2.Controls.Add(ctrl)
         Next
 

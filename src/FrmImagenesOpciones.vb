@@ -53,8 +53,9 @@ Public Class FrmImagenesOpciones
         Me.Height += 2
         Me.Width += 2
 
-        ' Runs on Shown so the controls built in Load already exist.
-        If Not IsNothing(lstCar) AndAlso lstCar.Count > 0 Then
+        ' Runs on Shown so the controls built in Load already exist; with the characteristics
+        ' section hidden there are none.
+        If Not IsNothing(FrmCar) AndAlso Not IsNothing(lstCar) AndAlso lstCar.Count > 0 Then
             Dim clsCar As New ClsCaracteristica()
             clsCar.lstCaracteristicasSelec = lstCar
             clsCar.setCaracteristicasSeleccionadas(FrmCar.pnlTodo)
@@ -108,7 +109,7 @@ Public Class FrmImagenesOpciones
                 Dim dif = altoReal - pnlCaracteristicas.Height
                 pnlCaracteristicas.Height = altoReal
 
-                Me.Height += (altoActual + dif)
+                Me.Height += dif
             End If
         End If
     End Sub

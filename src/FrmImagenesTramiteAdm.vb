@@ -106,7 +106,8 @@ Public Class FrmImagenesTramiteAdm
         Me.frmImg = New FrmImagenesTramite(Me.Cls.Tramite, True, True, Me.tipoCar, True)
         Me.frmImg.FrmImagenesLoad()
 
-        For Each control In frmImg.Controls
+        ' Over a copy, because each Add takes the control out of frmImg.Controls.
+        For Each control In frmImg.Controls.Cast(Of Control).ToList
             Me.spcTodo.Panel2.Controls.Add(control)
         Next
 

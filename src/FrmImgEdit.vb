@@ -199,13 +199,15 @@ Public Class FrmImgEdit
                     Case ContentAlignment.BottomCenter
                         sf.Alignment = StringAlignment.Center
                     Case ContentAlignment.BottomLeft
-                        sf.Alignment = StringAlignment.Far
-                    Case ContentAlignment.BottomRight
                         sf.Alignment = StringAlignment.Near
+                    Case ContentAlignment.BottomRight
+                        sf.Alignment = StringAlignment.Far
                     Case Else
                         sf.Alignment = StringAlignment.Center
                 End Select
                 g.DrawString(lbl.lblTexto.Text, lbl.lblTexto.Font, b, lbl.x_img, lbl.y_img, sf)
+                b.Dispose()
+                sf.Dispose()
             Next
             g.Dispose()
         Else

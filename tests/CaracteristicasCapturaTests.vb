@@ -32,6 +32,13 @@ Public Class CaracteristicasCapturaTests
         End Using
         Assert.Equal(VideoCaptureDevice.MonikerPrueba, ajustes("VideoCaptureDevice"))
         Esperar(400)
+        ' Frames are shown from the UI thread (none while it sleeps), each one releasing the one before.
+        Dim cuadro = pb.Image
+        Threading.Thread.Sleep(300)
+        Assert.Same(cuadro, pb.Image)
+        Esperar(300)
+        Assert.NotSame(cuadro, pb.Image)
+        Assert.Throws(Of ArgumentException)(Function() cuadro.Width)
         b("btnFotoCapturar").PerformClick()
         Assert.Equal(640, pb.Image.Width)
         Assert.True(b("btnFotoConfirmar").Visible And b("btnFotoDescartar").Visible)
@@ -77,6 +84,7 @@ Public Class CaracteristicasCapturaTests
         b("btnFotoDetener").PerformClick()
         Assert.True(b("btnFotoIniciar").Visible)
         Assert.False(b("btnFotoCapturar").Visible)
+        Assert.True(M(Of PictureBox)(frm, "pbxFotoNext").Visible AndAlso M(Of PictureBox)(frm, "pbxFotoPrev").Visible)
 
         b("btnAceptar").PerformClick()
         Assert.Equal(DialogResult.OK, frm.DialogResult)
@@ -193,8 +201,10 @@ Public Class CaracteristicasCapturaTests
         Dim grupo = M(Of Telerik.WinControls.UI.RadDropDownList)(frm, "cbxGrupo")
         grupo.SelectedItem = grupo.Items.First(Function(i) i.Text = "GENERAL")
         M(Of Telerik.WinControls.UI.RadDropDownList)(frm, "cbxCaracteristicaRelacionada").SelectedValue = dni.id
+        M(Of CheckBox)(frm, "ckbVisualizarImagen").Checked = True
         boton("btnGuardar").PerformClick()
         Dim media = Leer("MEDIA")
+        Assert.Equal("1", media.getAdicional("visualiza"))
         Assert.Equal({"IMAGEN.CALIDAD", "UNO", "Color [Red]", "GENERAL", "uso general"}, {media.tipo, media.cardinalidad, media.color, media.grupo, media.vDetalleAdic})
         Assert.Equal(3, media.orden)
         Assert.Equal(dni.id, media.caracteristica_relacionada_id)
@@ -221,6 +231,7 @@ Public Class CaracteristicasCapturaTests
         Assert.Equal({"nota"}, media.vLstCamposAdic)
         Assert.Equal("Nota breve", media.vTextoCampoAdic("nota"))
         Assert.Equal(dni.id, media.caracteristica_relacionada_id)
+        Assert.Equal("1", media.getAdicional("visualiza"))
 
         ' Retire, find it among the retired, reactivate.
         Elegir(grid, "MEDIA")
@@ -335,7 +346,12 @@ Public Class CaracteristicasCapturaTests
         alta.setAdicional(caracteristica.vNombreAdicTipoCampo & "nota", "TEXTO")
         alta.Insert(Conn, Nothing)
         Dim baja = Car("IMAGEN.CALIDAD", "BAJA", orden:=2)
-        Dim rojo = Car("IMAGEN.COLOR", "ROJO", "MULTIPLE"), verde = Car("IMAGEN.COLOR", "VERDE", "MULTIPLE", 2)
+        Dim rojo As New caracteristica With {.tipo = "IMAGEN.COLOR", .descripcion = "ROJO", .cardinalidad = "MULTIPLE", .orden = 1}
+        rojo.setAdicional(caracteristica.vNombreAdicCampo & "tono", "Tono")
+        rojo.setAdicional(caracteristica.vNombreAdicOrdenCampo & "tono", 1)
+        rojo.setAdicional(caracteristica.vNombreAdicTipoCampo & "tono", "TEXTO")
+        rojo.Insert(Conn, Nothing)
+        Dim verde = Car("IMAGEN.COLOR", "VERDE", "MULTIPLE", 2)
         Car("DOCUMENTO CLIENTE", "DNI")
         Dim previa = ClsEnumerados.Instancia.lstCaracteristica.Find(Function(c) c.id = alta.id).Clone
         previa.setAdicional("vnota", "previa")
@@ -346,6 +362,7 @@ Public Class CaracteristicasCapturaTests
         Dim nota = Controles(frm).OfType(Of SplitContainer).Single(Function(s) s.Name = "nota")
         Dim txt = Controles(nota).OfType(Of TextBox).Single
         Dim lista = Controles(frm).OfType(Of CheckedListBox).Single
+        Dim tono = Controles(frm).OfType(Of SplitContainer).Single(Function(s) s.Name = "tono")
 
         ' The previous choice is shown, with its extra value.
         Assert.Equal(alta.id, cbx.SelectedValue)
@@ -363,11 +380,19 @@ Public Class CaracteristicasCapturaTests
         cbx.SelectedValue = alta.id
         Assert.True(nota.Visible)
         txt.Text = "nueva"
+        ' Checking a value of the multiple list shows its extra field.
+        Assert.False(tono.Visible)
         lista.SetItemChecked(0, True)
+        Assert.True(tono.Visible)
         Assert.True(frm.ValidateChildren())
         Dim elegidas = frm.getCaracteristicasSeleccionadas
         Assert.Equal({alta.id, rojo.id, verde.id}, elegidas.Select(Function(c) c.id).OrderBy(Function(i) i))
         Assert.Equal("nueva", elegidas.Find(Function(c) c.id = alta.id).getAdicional("vnota"))
+        ' Loaded again with another stored choice, the list shows only that one.
+        CType(Campo(frm, "_Cls"), ClsCaracteristica).lstCaracteristicasSelec = New List(Of caracteristica) From {verde}
+        frm.setCaracteristicasSeleccionadas()
+        Assert.Equal({False, True}, Enumerable.Range(0, 2).Select(Function(i) lista.GetItemChecked(i)))
+        Assert.False(tono.Visible)
         frm.Dispose()
 
         ' The public call asks for the image characteristics in the same dialog and returns the choice.
@@ -376,6 +401,10 @@ Public Class CaracteristicasCapturaTests
                                     f.Close()
                                 End Sub)
             Assert.Equal({baja.id}, New ClsImagenFoto().SolicitarCaracteristicasImagenes().Select(Function(c) c.id))
+        End Using
+        ' The options dialog without its characteristics section opens even with a preselected list.
+        Using d As New Dialogos(Dialogos.Pulsar("btnConfirmar"))
+            Assert.NotNull(New ClsImagenFoto().SolicitarOpcionesImagenes(True, False, False, "IMAGEN.", New List(Of caracteristica) From {baja}))
         End Using
     End Sub
 

@@ -138,7 +138,8 @@ Public Class ExportarVisoresTests
         Preparar()
         Dim descargas = CarpetaNueva()
         Dim p = Prod("A1")
-        Dim fotos = {Foto(p, "ancha.png", Png(1600, 400), 1), Foto(p, "alta.png", Png(300, 600), 2), Foto(p, "doc.pdf", PdfCon(2), 3), Foto(p, "nota.docx", {1, 2, 3, 4}, 4)}
+        Dim fotos = {Foto(p, "ancha.png", Png(1600, 400), 1), Foto(p, "cuadrada.png", Png(2000, 1900), 2), Foto(p, "alta.png", Png(300, 600), 3),
+            Foto(p, "doc.pdf", PdfCon(2), 4), Foto(p, "nota.docx", {1, 2, 3, 4}, 5)}
         Dim frm = Galeria(p)
         Marcar(frm, fotos.Select(Function(f) f.id).ToArray)
         ' A double-click on a tile opens the viewer at that photo.
@@ -153,6 +154,10 @@ Public Class ExportarVisoresTests
         Assert.Equal(Math.Min(pnl.Width, 1600), pbx.Width)
         Assert.InRange(pbx.Height, pbx.Width \ 4 - 1, pbx.Width \ 4 + 1)
         Assert.False(Control(Of LinkLabel)(v, "lklDescargar").Visible)
+        ' Landscape, but too high at the panel's width: as high as the panel.
+        Tecla(v, Keys.Right)
+        Assert.Equal(pnl.Height, pbx.Height)
+        Assert.Equal(0, pbx.Top)
         ' Portrait: as high as the panel.
         Tecla(v, Keys.Right)
         Assert.Equal(pnl.Height, pbx.Height)

@@ -244,6 +244,21 @@ Public Class GaleriaProductoTests
         End Using
         Assert.Equal({f2.id, f3.id, f1.id}, Enumerable.Range(1, 3).Select(Function(n) CInt(Sql("SELECT id FROM foto WHERE nro_orden=@p0", n))))
         Assert.Equal({f2.id, f3.id, f1.id}, Fichas(frm).Select(Function(x) CType(x.Tag, foto).id))
+
+        ' A retired photo, hidden by the filter, is neither offered nor moved with the shown ones.
+        Dim p2 = Prod("P2")
+        Dim a = NuevaFoto(p2, 1), b = NuevaFoto(p2, 2), c = NuevaFoto(p2, 3)
+        Sql("UPDATE foto SET fecha_baja=@p0 WHERE id=@p1", Date.Now, b.id)
+        frm = Galeria(p2)
+        Marcar(frm, a.id)
+        Assert.True(AbrirMenu(frm))
+        mover = Item(frm, "btnMover")
+        Assert.Equal({"1", "2"}, mover.DropDownItems.Cast(Of ToolStripItem).Select(Function(x) x.Text))
+        Using d As New Dialogos(Dialogos.Cerrar(DialogResult.OK))
+            mover.DropDownItems(1).PerformClick()
+        End Using
+        Assert.Equal({c.id, a.id}, Fichas(frm).Select(Function(x) CType(x.Tag, foto).id))
+        Assert.Equal({1, 2}, {c.id, a.id}.Select(Function(id) CInt(Sql("SELECT nro_orden FROM foto WHERE id=@p0", id))))
     End Sub
 
     <Fact>

@@ -15,6 +15,11 @@ Public Class PlantillasWebTests
         Return sl
     End Function
 
+    ''' <summary>The columns of img where rows desde to desde + 40 hold red (text drawn in red).</summary>
+    Private Shared Function ColumnasRojas(img As Bitmap, desde As Integer) As List(Of Integer)
+        Return Enumerable.Range(0, img.Width).Where(Function(x) Enumerable.Range(desde, 40).Any(Function(y) img.GetPixel(x, y).R > 200 AndAlso img.GetPixel(x, y).G < 80)).ToList
+    End Function
+
     <Fact>
     Public Sub EditorDePlantilla()
         Preparar()
@@ -60,17 +65,26 @@ Public Class PlantillasWebTests
                 Assert.Equal(Color.Red.ToArgb, lbl.ForeColor.ToArgb)
                 ' Align and remove from the label's own menu.
                 AbrirMenu(frm, menu:="cmtLbl", origen:=lbl)
-                Item(frm, "btnCentrar").PerformClick()
-                Assert.Equal(ContentAlignment.BottomCenter, lbl.TextAlign)
+                Item(frm, "btnAlinearIzquierda").PerformClick()
                 AbrirMenu(frm, menu:="cmtLbl", origen:=doc)
                 Item(frm, "btnQuitarLbl").PerformClick()
                 Assert.False(panel.Controls.Contains(doc))
-                ' Preview hides the labels (their text is drawn), a second click brings them back.
+                ' Preview hides the labels (their text is drawn: aligned left, it starts where the label
+                ' starts), a second click brings them back.
                 Dim preview = CType(Campo(frm, "_btnPreview"), ToolStripButton)
                 preview.PerformClick()
                 Assert.False(lbl.Visible OrElse panel.Controls.Contains(lbl))
+                Dim pic = CType(Campo(frm, "_picImagen"), PictureBox), x = lbl.Left + 4
+                Using pantalla As New Bitmap(pic.Width, pic.Height), g = Graphics.FromImage(pantalla)
+                    g.CopyFromScreen(pic.PointToScreen(Point.Empty), Point.Empty, pic.Size)
+                    Dim rojas = ColumnasRojas(pantalla, lbl.Top + 1)
+                    Assert.True(rojas.Count > 20 AndAlso rojas.Min >= x - 2, String.Join(",", rojas))
+                End Using
                 preview.PerformClick()
                 Assert.True(lbl.Visible AndAlso panel.Controls.Contains(lbl))
+                AbrirMenu(frm, menu:="cmtLbl", origen:=lbl)
+                Item(frm, "btnCentrar").PerformClick()
+                Assert.Equal(ContentAlignment.BottomCenter, lbl.TextAlign)
                 Using d As New Dialogos(Dialogos.Escribir("www.ejemplo.com"))
                     CType(Campo(frm, "_btnUrl"), ToolStripButton).PerformClick()
                     Assert.Equal(0, d.Pendientes)
@@ -91,6 +105,10 @@ Public Class PlantillasWebTests
         Assert.Equal("PEREZ ANA", etiqueta.Text)
         Assert.False(etiqueta.Visible)
         CerrarFormularios()
+        ' A template without a photo shows the placeholder.
+        Using vacia As New FrmImgEdit(Nothing, False)
+            Assert.NotNull(CType(Campo(vacia, "_picImagen"), PictureBox).Image)
+        End Using
     End Sub
 
     <Fact>
@@ -118,6 +136,14 @@ Public Class PlantillasWebTests
         Next
         Assert.Equal(0, distintos)
         Assert.True(rojos > 20)
+        ' Aligned left the text starts at x; aligned right it ends there.
+        For Each alineacion In {ContentAlignment.BottomLeft, ContentAlignment.BottomRight}
+            Dim j = JsonConvert.DeserializeObject(Of List(Of jsonImg))(f.json)
+            j(0).alienacion = CStr(CInt(alineacion))
+            f.json = JsonConvert.SerializeObject(j)
+            Dim rojas = ColumnasRojas(CType(New ClsImgEdit().getImagenSinVariables(f, sl), Bitmap), 50)
+            Assert.True(rojas.Count > 20 AndAlso If(alineacion = ContentAlignment.BottomLeft, rojas.Min >= 148, rojas.Max <= 152), alineacion & ": " & String.Join(",", rojas))
+        Next
         ' A variable that is not of the greeting's category gives no picture.
         f.json = f.json.Replace("NOMBRE Y APELLIDO", "EDAD")
         Assert.Null(New ClsImgEdit().getImagenSinVariables(f, sl))

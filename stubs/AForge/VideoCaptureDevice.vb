@@ -36,6 +36,13 @@ Namespace AForge.Video.DirectShow
             hilo.Start()
         End Sub
 
+        ''' <summary>True while the capture thread runs.</summary>
+        Public ReadOnly Property IsRunning As Boolean
+            Get
+                Return hilo IsNot Nothing AndAlso hilo.IsAlive
+            End Get
+        End Property
+
         ''' <summary>Stops the thread; no frame arrives after it returns.</summary>
         Public Sub [Stop]()
             detener = True
