@@ -505,6 +505,8 @@ Public Class ClsImagenFoto : Inherits ClsMain
             If guardar Then
                 AbrirBarraProgreso(lstF.Count)
                 IniciarTrn()
+                ' The photos already uploaded, which a rollback does not remove from the web service.
+                Dim lstGuardadas As New List(Of foto)
                 Try
                     Dim cat_log As log_categoria = log.GetCategoria("CARGA DE IMAGEN MANUAL", "Código_Descripción|Nombre_Archivo|Observacion|Caracteristicas", "vDescripcionProducto|vAdicNombreArchivo|observacion|vCaracteristicasLog")
                     Dim detalle As String = ""
@@ -524,6 +526,7 @@ Public Class ClsImagenFoto : Inherits ClsMain
                         foto.foto = ArchivoAGuardar
                         If usaWSFotos Then
                             ClsFoto.SetWsFoto(foto, Nothing)
+                            lstGuardadas.Add(foto)
                         End If
                         PersistirFotoCaracteristicas(foto)
                         If flagNueva Then
@@ -554,6 +557,9 @@ Public Class ClsImagenFoto : Inherits ClsMain
                     gettrn.Commit()
                 Catch ex As Exception
                     gettrn.Rollback()
+                    For Each fotoGuardada In lstGuardadas
+                        ClsFoto.EliminarWsFoto(fotoGuardada)
+                    Next
                     CerrarBarraProgreso()
                     MessageBox.Show(My.Resources.Resources.ERROR_GUARDAR & vbNewLine & vbNewLine & ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
