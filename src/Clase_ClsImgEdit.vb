@@ -193,9 +193,10 @@ Public Class ClsImgEdit
                     .AutoSize = True
                     .Text = i.nombreVariable
 
-                    ' Labels saved without an alignment default to BottomRight.
+                    ' Labels saved without an alignment default to BottomLeft, so they are drawn from
+                    ' their x.
                     If i.alienacion Is Nothing Then
-                        .TextAlign = ContentAlignment.BottomRight
+                        .TextAlign = ContentAlignment.BottomLeft
                     Else
                         .TextAlign = i.alienacion
                     End If

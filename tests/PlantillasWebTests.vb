@@ -147,6 +147,16 @@ Public Class PlantillasWebTests
         ' A variable that is not of the greeting's category gives no picture.
         f.json = f.json.Replace("NOMBRE Y APELLIDO", "EDAD")
         Assert.Null(New ClsImgEdit().getImagenSinVariables(f, sl))
+        ' The sample template (db/ejemplo.sql) for client 1: its variable, saved without an alignment, is
+        ' drawn whole from its x (20).
+        Preparar()
+        Sql(File.ReadAllText(Path.Combine(RaizRepositorio, "db", "ejemplo.sql")))
+        Dim muestra As New foto With {.id = 1}, linea As New salutacion_linea With {.id = 1}
+        muestra.Refresh()
+        linea.Refresh()
+        Dim dibujo = CType(New ClsImgEdit().getImagenSinVariables(muestra, linea), Bitmap)
+        Dim negras = Enumerable.Range(0, dibujo.Width).Where(Function(x) Enumerable.Range(20, 30).Any(Function(y) dibujo.GetPixel(x, y).GetBrightness < 0.3)).ToList
+        Assert.True(negras.Count > 80 AndAlso negras.Min >= 18, String.Join(",", negras))
     End Sub
 
     <Fact>
