@@ -748,13 +748,13 @@ Public Class ClsImagenFoto : Inherits ClsMain
             IniciarTrn()
             Try
                 For Each arch In lstArch
-                    Dim foto1 As New foto
+                    Dim fot As New foto
                     Me.PermiteArchivo = True
                     Me.PermiteImagen = True
                     ' With the last flag set, the client is found from the document number at the
                     ' start of the file name. This path has no duplicate check.
-                    foto1 = CargarArchivoEnFoto(arch, True, Nothing, lstCar, frmOpcImg.UsarCodigoPropio, True, Nothing, Nothing, Nothing, Nothing, True)
-                    If Not foto1 Is Nothing Then lst.Add(foto1)
+                    fot = CargarArchivoEnFoto(arch, True, Nothing, lstCar, frmOpcImg.UsarCodigoPropio, True, Nothing, Nothing, Nothing, Nothing, True)
+                    If Not fot Is Nothing Then lst.Add(fot)
                     AvanzarBarraProgreso()
                 Next
                 gettrn.Commit()
@@ -1338,7 +1338,7 @@ Public Class ClsImagenFoto : Inherits ClsMain
                 If usaWSFotos Then
                     ClsFoto.GetWsFotosReales(lstF, True)
                 End If
-                Dim cantImgYaExis As Integer = 0
+                Dim cantDescargadas As Integer = 0
                 dir = FuncUtiles.GetDirFromPath(.FileName)
                 For Each f In lstF
                     If f.vEsImagen Then
@@ -1347,18 +1347,18 @@ Public Class ClsImagenFoto : Inherits ClsMain
                             ' Images are re-encoded as JPEG under their stored name, whatever its
                             ' extension. A later file with the same name replaces an earlier one.
                             img.Save(Path.Combine(dir, f.getAdicional("NOMBRE")), System.Drawing.Imaging.ImageFormat.Jpeg)
-                            cantImgYaExis += 1
+                            cantDescargadas += 1
                         End If
                     Else
-                        Using leer = File.Create(Path.Combine(dir, f.getAdicional("NOMBRE")))
-                            leer.Write(f.fotoReal, 0, f.fotoReal.Length)
+                        Using archivo = File.Create(Path.Combine(dir, f.getAdicional("NOMBRE")))
+                            archivo.Write(f.fotoReal, 0, f.fotoReal.Length)
                         End Using
-                        cantImgYaExis += 1
+                        cantDescargadas += 1
                     End If
                     AvanzarBarraProgreso()
                 Next
                 CerrarBarraProgreso()
-                MessageBox.Show("Se descargaron " & cantImgYaExis & " imágenes en: " & dir)
+                MessageBox.Show("Se descargaron " & cantDescargadas & " imágenes en: " & dir)
             End If
         End With
     End Sub
@@ -1384,9 +1384,9 @@ Public Class ClsImagenFoto : Inherits ClsMain
                 Dim NombreArchivoZip As String = $"Imagenes_{dtpFecha.Year}{dtpFecha.Month}{dtpFecha.Day}_{dtpFecha.Hour}{dtpFecha.Minute}.zip"
                 Dim ArchivoTemp As String = System.IO.Path.Combine(System.IO.Path.GetTempPath, $"{NombreArchivoZip}")
                 System.IO.File.Delete(ArchivoTemp)
-                Using memoriaTemp = IO.Compression.ZipFile.Open(ArchivoTemp, IO.Compression.ZipArchiveMode.Create)
+                Using zip = IO.Compression.ZipFile.Open(ArchivoTemp, IO.Compression.ZipArchiveMode.Create)
                     For Each varFoto In lstF
-                        Using archTemp As Stream = memoriaTemp.CreateEntry(varFoto.getAdicional("NOMBRE")).Open
+                        Using archTemp As Stream = zip.CreateEntry(varFoto.getAdicional("NOMBRE")).Open
                             archTemp.Write(varFoto.fotoReal, 0, varFoto.fotoReal.Length)
                         End Using
                         AvanzarBarraProgreso()
@@ -1456,11 +1456,10 @@ Public Class ClsImagenFoto : Inherits ClsMain
     Public Sub CargarProductos(ByVal rubro_id As Integer, ByVal marca_id As Integer, ByVal codigo As String, ByVal conSinImagen As Boolean?, ByVal categoria_id As Integer,
                                ByVal calidad_id As Integer, ByVal ancho As Integer, ByVal anchoOperador As String, ByVal alto As Integer, ByVal altoOperador As String, Optional fecha_alta_desde As Date = Nothing, Optional fecha_alta_hasta As Date = Nothing)
 
-        Dim fKnownRubro_id = rubro_id
         Dim lstRubroPorFiltrar As New List(Of Integer)
-        If fKnownRubro_id > 0 Then
-            lstRubroPorFiltrar.Add(fKnownRubro_id)
-            Dim rb = ClsEnumerados.Instancia.lst_Rubro.Find(Function(x) x.id = fKnownRubro_id)
+        If rubro_id > 0 Then
+            lstRubroPorFiltrar.Add(rubro_id)
+            Dim rb = ClsEnumerados.Instancia.lst_Rubro.Find(Function(x) x.id = rubro_id)
             If Not rb Is Nothing Then
                 ' The selected category is searched together with the ids listed in v_lst_Hijos.
                 lstRubroPorFiltrar.AddRange((From a In rb.v_lst_Hijos Select a.id).ToList)
@@ -1469,12 +1468,11 @@ Public Class ClsImagenFoto : Inherits ClsMain
         ' With no category, brand or code the list stays empty, so no photos are loaded.
         lstProducto = Nothing
         If lstRubroPorFiltrar.Count > 0 Or marca_id > 0 Or Not String.IsNullOrWhiteSpace(codigo) Then
-            Dim lstprov As New List(Of propiedad_valor)
-            Dim fKnownrubrosStr = String.Join(",", lstRubroPorFiltrar)
-            Dim fKnownprov_id As Integer = 0
-            Dim fKnownCodigo As String = codigo
-            Dim fKnownCodigoB As Boolean = Not String.IsNullOrWhiteSpace(fKnownCodigo)
-            lstProducto = producto.FillListByFilter(getConn, "", fKnownCodigo, "", 0, "", Nothing, fKnownrubrosStr, 0, marca_id, False, fKnownprov_id, fKnownCodigoB, fKnownprov_id > 0, lstprov, Date.MinValue, False, Nothing, Date.MinValue, "", 0, "", False, Nothing, Nothing, 0)
+            Dim lstPropiedades As New List(Of propiedad_valor)
+            Dim rubros = String.Join(",", lstRubroPorFiltrar)
+            Dim proveedor_id As Integer = 0
+            Dim porCodigo As Boolean = Not String.IsNullOrWhiteSpace(codigo)
+            lstProducto = producto.FillListByFilter(getConn, "", codigo, "", 0, "", Nothing, rubros, 0, marca_id, False, proveedor_id, porCodigo, proveedor_id > 0, lstPropiedades, Date.MinValue, False, Nothing, Date.MinValue, "", 0, "", False, Nothing, Nothing, 0)
 
         End If 'obtener todos los productos de un rubro y descendientes
 
