@@ -823,22 +823,22 @@ Public Class FrmImagenes
     ''' "Frente", while two different texts leave the field blank.
     ''' </summary>
     Public Overridable Sub btnModificarObservacion_Click(sender As Object, e As EventArgs) Handles btnModificarObservacion.Click
-        Dim lstObsVacio As New List(Of String)
+        Dim lstObs As New List(Of String)
         Dim fotos As List(Of foto) = getFotosSeleccionadas(cmsImagen.Parent)
         Dim cantF As Integer = fotos.Count
         If cantF > 0 Then
-            lstObsVacio = (From foto In fotos
+            lstObs = (From foto In fotos
                            Select f = foto, obs = foto.observacion.Trim.ToUpper
                            Group By obs = obs Into Group
                            Select Group.First.f.observacion).ToList
         End If
-        Dim descuento As String = ""
-        If lstObsVacio.Count = 1 Then
-            descuento = lstObsVacio.First
+        Dim obsInicial As String = ""
+        If lstObs.Count = 1 Then
+            obsInicial = lstObs.First
         End If
 
         topMost = False
-        Dim frm As New modFunciones.FrmIngresar("Indique una descripción para las " & cantF & " fotos seleccionadas.", "Descripción", descuento)
+        Dim frm As New modFunciones.FrmIngresar("Indique una descripción para las " & cantF & " fotos seleccionadas.", "Descripción", obsInicial)
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
             If persistir Then
                 Cls.AbrirBarraProgreso(cantF * 2)
@@ -888,7 +888,7 @@ Public Class FrmImagenes
             topMost = False
             Dim frm As New modFunciones.FrmIngresar("Indicar: " & btnTexto & " para las " & cantF & " fotos seleccionadas.", btnTexto, lstO, "id", "descripcion", blanco)
             If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
-                Dim carSel As caracteristica = CType(frm, Control).Tag
+                Dim carSel As caracteristica = frm.Tag
                 Cls.AbrirBarraProgreso(cantF * 2)
                 For Each foto As foto In fotos
                     ' This replaces rather than adds: existing features of the same type are
@@ -1206,7 +1206,7 @@ Public Class FrmImagenes
         RaiseEvent ImagenesCopiadas(fotos)
     End Sub
 
-    Private Sub PDFVIEWERToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles btnVerPdf.Click
+    Private Sub btnVerPdf_Click(sender As Object, e As EventArgs) Handles btnVerPdf.Click
         Dim frmPdf As New FrmPdfViewer(getFotosSeleccionadas().FindAll(Function(x) x.id > 0))
         frmPdf.Show()
     End Sub
