@@ -379,25 +379,24 @@ Public Class ClsCaracteristica
                         ' All extra fields of the type are hidden first, then those of the new
                         ' value are shown, so switching values leaves no earlier fields visible.
                         ' The search starts at the form, so it reaches every nested container.
-                        OcultarCamposAdicionales(sender.tag, frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                        OcultarCamposAdicionales(sender.tag, frm.Controls.Cast(Of Control).ToList)
 
-                        MostrarCamposAdicionales(car, frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                        MostrarCamposAdicionales(car, frm.Controls.Cast(Of Control).ToList)
                     ElseIf sender.GetType Is GetType(CheckedListBox) Then
 
                         ' Every checked item shows its own fields after the type's fields are
                         ' hidden.
-                        Dim tipostring$ = sender.tag
-                        OcultarCamposAdicionales(tipostring, frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                        OcultarCamposAdicionales(sender.tag, frm.Controls.Cast(Of Control).ToList)
 
                         For Each car As caracteristica In DirectCast(sender, CheckedListBox).CheckedItems
-                            MostrarCamposAdicionales(car, frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                            MostrarCamposAdicionales(car, frm.Controls.Cast(Of Control).ToList)
                         Next
                     ElseIf sender.GetType Is GetType(Telerik.WinControls.UI.RadCheckedDropDownList) Then
                         ' The multiple-choice dropdown works the same way, over its checked items.
-                        OcultarCamposAdicionales(sender.tag, frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                        OcultarCamposAdicionales(sender.tag, frm.Controls.Cast(Of Control).ToList)
 
                         For Each ckI As Telerik.WinControls.UI.RadCheckedListDataItem In DirectCast(sender, Telerik.WinControls.UI.RadCheckedDropDownList).CheckedItems
-                            MostrarCamposAdicionales(DirectCast(ckI.DataBoundItem, caracteristica), frm.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                            MostrarCamposAdicionales(DirectCast(ckI.DataBoundItem, caracteristica), frm.Controls.Cast(Of Control).ToList)
                         Next
                     End If
                 End If
@@ -430,7 +429,7 @@ Public Class ClsCaracteristica
 
             'si el control tiene hijos, va a recurrir para obtener ell valor del tag
             If ctr.Controls.Count > 0 Then
-                OcultarCamposAdicionales(tipo, ctr.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                OcultarCamposAdicionales(tipo, ctr.Controls.Cast(Of Control).ToList)
             End If
         Next
     End Sub
@@ -459,7 +458,7 @@ Public Class ClsCaracteristica
 
             'si el control tiene hijos, va a recurrir para obtener ell valor del tag
             If ctr.Controls.Count > 0 Then
-                MostrarCamposAdicionales(car, ctr.Controls.Cast(Of Object).Select(Function(x) DirectCast(x, Control)).ToList)
+                MostrarCamposAdicionales(car, ctr.Controls.Cast(Of Control).ToList)
             End If
         Next
     End Sub
@@ -491,26 +490,26 @@ Public Class ClsCaracteristica
                         ' Reset before the lookup so a type with no stored selection ends on no
                         ' choice. Find takes only the first stored value of the type.
                         cbx.SelectedValue = 0
-                        Dim imgR As caracteristica = lstCaracteristicasSelec.Find(Function(x) x.tipo = cbx.Tag)
-                        If imgR IsNot Nothing Then
-                            cbx.SelectedValue = imgR.id
+                        Dim car As caracteristica = lstCaracteristicasSelec.Find(Function(x) x.tipo = cbx.Tag)
+                        If car IsNot Nothing Then
+                            cbx.SelectedValue = car.id
                         Else
                             cbx.SelectedValue = 0
                         End If
 
                     ElseIf obj.tag IsNot Nothing AndAlso obj.tag.GetType Is GetType(caracteristica) Then
                         'obtener el nombre del panel contenedor, que indica el nombre del campo a recuperar
-                        Dim nomCampo$ = CType(obj, ComboBox).Parent.Name
+                        Dim nomCampo$ = cbx.Parent.Name
 
-                        If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = CType(obj, ComboBox).Parent.Parent.Name
+                        If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = cbx.Parent.Parent.Name
 
 
                         If nomCampo IsNot Nothing AndAlso nomCampo.GetType Is GetType(String) AndAlso Not String.IsNullOrWhiteSpace(nomCampo) Then
-                            Dim imgR As caracteristica = lstCaracteristicasSelec.Find(Function(x) x.id = DirectCast(cbx.Tag, caracteristica).id)
-                            If imgR IsNot Nothing Then
+                            Dim car As caracteristica = lstCaracteristicasSelec.Find(Function(x) x.id = DirectCast(cbx.Tag, caracteristica).id)
+                            If car IsNot Nothing Then
                                 ' The key "v" & container name matches what getSeleccionadas
                                 ' writes with setAdicional.
-                                Dim valor$ = imgR.getAdicional("v" & nomCampo)
+                                Dim valor$ = car.getAdicional("v" & nomCampo)
                                 cbx.Text = valor
                             End If
                         End If
@@ -537,7 +536,7 @@ Public Class ClsCaracteristica
                             Dim inti As Integer = i
                             ' Matching items are checked and the others cleared, so an earlier
                             ' load leaves no stale checks.
-                            If lstCaracteristicasSelec.Exists(Function(x) x.tipo = DirectCast(cbx, Control).Tag And x.id = DirectCast(cbx.Items(inti).DataBoundItem, caracteristica).id) Then
+                            If lstCaracteristicasSelec.Exists(Function(x) x.tipo = cbx.Tag And x.id = DirectCast(cbx.Items(inti).DataBoundItem, caracteristica).id) Then
                                 cbx.Items(inti).Checked = True
                             Else
                                 cbx.Items(inti).Checked = False
@@ -553,15 +552,15 @@ Public Class ClsCaracteristica
 
                 If txt.Tag IsNot Nothing AndAlso txt.Tag.GetType Is GetType(caracteristica) Then
                     'obtener el nombre del panel contenedor, que indica el nombre del campo a recuperar
-                    Dim nomCampo$ = DirectCast(obj, TextBox).Parent.Name
+                    Dim nomCampo$ = txt.Parent.Name
 
-                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = DirectCast(obj, TextBox).Parent.Parent.Name
+                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = txt.Parent.Parent.Name
 
 
                     If nomCampo IsNot Nothing AndAlso nomCampo.GetType Is GetType(String) AndAlso Not String.IsNullOrWhiteSpace(nomCampo) Then
-                        Dim imgR As caracteristica = lstCaracteristicasSelec.Find(Function(x) x.id = DirectCast(txt.Tag, caracteristica).id)
-                        If imgR IsNot Nothing Then
-                            Dim valor$ = imgR.getAdicional("v" & nomCampo)
+                        Dim car As caracteristica = lstCaracteristicasSelec.Find(Function(x) x.id = DirectCast(txt.Tag, caracteristica).id)
+                        If car IsNot Nothing Then
+                            Dim valor$ = car.getAdicional("v" & nomCampo)
                             txt.Text = valor
                         End If
                     End If
@@ -573,9 +572,9 @@ Public Class ClsCaracteristica
 
                 If dtp.Tag IsNot Nothing AndAlso dtp.Tag.GetType Is GetType(caracteristica) Then
                     'obtener el nombre del panel contenedor, que indica el nombre del campo a recuperar
-                    Dim nomCampo$ = DirectCast(obj, DateTimePicker).Parent.Name
+                    Dim nomCampo$ = dtp.Parent.Name
 
-                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = DirectCast(obj, DateTimePicker).Parent.Parent.Name
+                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = dtp.Parent.Parent.Name
 
 
                     If nomCampo IsNot Nothing AndAlso nomCampo.GetType Is GetType(String) AndAlso Not String.IsNullOrWhiteSpace(nomCampo) Then
@@ -640,9 +639,9 @@ Public Class ClsCaracteristica
                     ElseIf ctr.tag IsNot Nothing AndAlso ctr.tag.GetType Is GetType(caracteristica) Then
 
                         'obtener el nombre del panel contenedor, que indica el nombre del campo a recuperar
-                        Dim nomCampo$ = CType(ctr, ComboBox).Parent.Name
+                        Dim nomCampo$ = cbx.Parent.Name
 
-                        If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = CType(ctr, ComboBox).Parent.Parent.Name
+                        If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = cbx.Parent.Parent.Name
 
                         'si el nombre es un string guardar el valor
                         If nomCampo IsNot Nothing AndAlso nomCampo.GetType Is GetType(String) AndAlso Not String.IsNullOrWhiteSpace(nomCampo) Then
@@ -690,9 +689,9 @@ Public Class ClsCaracteristica
 
                 If txt.Tag IsNot Nothing AndAlso txt.Tag.GetType Is GetType(caracteristica) Then
                     'obtener el nombre del panel contenedor, que indica el nombre del campo a recuperar
-                    Dim nomCampo$ = CType(ctr, TextBox).Parent.Name
+                    Dim nomCampo$ = txt.Parent.Name
 
-                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = CType(ctr, TextBox).Parent.Parent.Name
+                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = txt.Parent.Parent.Name
 
 
                     If nomCampo IsNot Nothing AndAlso nomCampo.GetType Is GetType(String) AndAlso Not String.IsNullOrWhiteSpace(nomCampo) Then
@@ -708,9 +707,9 @@ Public Class ClsCaracteristica
 
                 If dtp.Tag IsNot Nothing AndAlso dtp.Tag.GetType Is GetType(caracteristica) Then
                     'obtener el nombre del panel contenedor, que indica el nombre del campo a recuperar
-                    Dim nomCampo$ = CType(ctr, DateTimePicker).Parent.Name
+                    Dim nomCampo$ = dtp.Parent.Name
 
-                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = CType(ctr, DateTimePicker).Parent.Parent.Name
+                    If String.IsNullOrWhiteSpace(nomCampo) Then nomCampo = dtp.Parent.Parent.Name
 
 
                     If nomCampo IsNot Nothing AndAlso nomCampo.GetType Is GetType(String) AndAlso Not String.IsNullOrWhiteSpace(nomCampo) Then
@@ -741,7 +740,6 @@ Public Class ClsCaracteristica
     ''' Entry point for a Panel, and it reads the panel's controls.
     ''' </summary>
     Private Function getSeleccionadas(ByVal pnl As Panel) As List(Of caracteristica)
-        Dim lstT As New List(Of caracteristica)
         Return getSeleccionadas(pnl.Controls)
 
     End Function

@@ -530,8 +530,7 @@ Public Class FrmCaracteristica
     End Sub
 
     Private Sub txtBuscar_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtBuscar.KeyPress
-        ' Chr(13) is Enter.
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             btnBuscar_Click(Nothing, Nothing)
         End If
     End Sub
@@ -845,14 +844,14 @@ Public Class FrmCaracteristica
             With Cls.Caracteristica
                 ' The key is lower case. Adding a name that already exists overwrites its text,
                 ' order, type and values.
-                Dim prevKey As String = txtNombreCampo.Text.Trim.ToLower
-                .setAdicional(.vNombreAdicCampo & prevKey, txtTextoCampo.Text.Trim)
+                Dim key As String = txtNombreCampo.Text.Trim.ToLower
+                .setAdicional(.vNombreAdicCampo & key, txtTextoCampo.Text.Trim)
 
                 ' The field goes after every other field, so re-adding an edited field moves it to
                 ' the end. Example: others at 1 and 3 give 4.
                 Dim orden As Integer = 1
                 For Each adic In .vLstCamposAdic
-                    If adic <> prevKey Then
+                    If adic <> key Then
                         Dim o As Integer = .vOrdenCampoAdic(adic)
                         If o >= orden Then
                             orden = o + 1
@@ -860,16 +859,16 @@ Public Class FrmCaracteristica
                     End If
                 Next
 
-                .setAdicional(.vNombreAdicOrdenCampo & prevKey, orden)
+                .setAdicional(.vNombreAdicOrdenCampo & key, orden)
 
-                .setAdicional(.vNombreAdicTipoCampo & prevKey, cbxTipoCampo.Text)
+                .setAdicional(.vNombreAdicTipoCampo & key, cbxTipoCampo.Text)
 
                 ' txtEnumeradoCampo is only visible when spcCampo.Panel2 is expanded, i.e. for
                 ' type ENUMERADO. Other types store an empty value list.
                 If txtEnumeradoCampo.Visible Then
-                    .setAdicional(.vNombreAdicEnumeradoCampo & prevKey, txtEnumeradoCampo.Text.Trim)
+                    .setAdicional(.vNombreAdicEnumeradoCampo & key, txtEnumeradoCampo.Text.Trim)
                 Else
-                    .setAdicional(.vNombreAdicEnumeradoCampo & prevKey, "")
+                    .setAdicional(.vNombreAdicEnumeradoCampo & key, "")
                 End If
             End With
 
@@ -951,7 +950,7 @@ Public Class FrmCaracteristica
                 End If
                 ' The group is stored by its text, not its id. "0" is the no-group entry.
                 If cbxGrupo.SelectedValue > 0 Then
-                    .grupo = CType(cbxGrupo.SelectedItem.DataBoundItem, FuncUtiles.datoCadena).valor.ToString
+                    .grupo = CType(cbxGrupo.SelectedItem.DataBoundItem, FuncUtiles.datoCadena).valor
                 Else
                     .grupo = ""
                 End If

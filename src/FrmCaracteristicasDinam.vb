@@ -55,7 +55,7 @@ Public Class FrmCaracteristicasDinam
                 "INTERNO")) Then
             ' This runs after DibujarCaracteristicas because it locks the controls that call
             ' created.
-            If Not usuario_autorizado.EstaAutorizado("MODIFICAR CARACTERISTICAS DE CLIENTE", "Permite al usuario cargar o modificar las características de un cliente.", 0) Then
+            If Not usuario_autorizado.EstaAutorizado("MODIFICAR CARACTERISTICAS DE CLIENTE", "Permite al usuario cargar o modificar las características de un cliente.", ClsEnumerados.Acceso.Usuario) Then
                 'Pone todo en solo lectura 
                 ClsEstilo.SoloLecturaHijos(Me.pnlTodo.Controls)
             End If
