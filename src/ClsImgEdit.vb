@@ -32,7 +32,7 @@ Public Class ClsImgEdit
 
     Property ImgEdit As ImgEdit
         Get
-            If _ImgEdit Is Nothing Then _ImgEdit = New imgEdit
+            If _ImgEdit Is Nothing Then _ImgEdit = New ImgEdit
             Return _ImgEdit
         End Get
         Set(value As ImgEdit)
