@@ -316,9 +316,9 @@ Partial Public Class FrmImagenesEntidadAdm
         Dim iColumn As Integer = e.ColumnIndex
         Dim iRow As Integer = e.RowIndex
 
-        Dim pCoe As String = e.Exception.Message
+        Dim detalleError As String = e.Exception.Message
 
-        Dim pFt As foto = CType(dgvFotos.CurrentRow.DataBoundItem, foto)
+        Dim fotoFila As foto = CType(dgvFotos.CurrentRow.DataBoundItem, foto)
     End Sub
 
     Private Sub frmImg_DatosActualizados(Entidad As entidad, motivo As String) Handles frmImg.DatosActualizados

@@ -196,14 +196,14 @@ Public Class FrmImagenesTramiteAdm
     End Sub
 
     Private Sub btnBajaFoto_Click(sender As Object, e As EventArgs) Handles btnBajaFoto.Click, btnReactivarFoto.Click
-        ' Both menu items share this handler. bLigero is True for withdrawal and False for
+        ' Both menu items share this handler. esBaja is True for withdrawal and False for
         ' reactivation.
-        Dim bLigero As Boolean = sender Is Me.btnBajaFoto
-        If MessageBox.Show("¿Está seguro de que desea " & IIf(bLigero, "dar de baja", "reactivar") & " el archivo seleccionado?", "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
+        Dim esBaja As Boolean = sender Is Me.btnBajaFoto
+        If MessageBox.Show("¿Está seguro de que desea " & IIf(esBaja, "dar de baja", "reactivar") & " el archivo seleccionado?", "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
             Dim fecha As Date = modEntities.ClsMain.FechaHora
 
             With Me.Cls.Foto
-                If bLigero Then
+                If esBaja Then
                     ' The row is marked "U" only if its state actually changes.
                     If Not .vBaja Then
                         .fecha_baja = fecha

@@ -135,7 +135,7 @@ Public Class FrmImgEdit
         Dim imgEdit As ImgEdit = cls.lstImageEdit.Find(Function(x) x.lblTexto.Name = lbl.Name)
         ' The offset between the cursor in screen coordinates and the label's corner is stored.
         ' Dragging then keeps the label under the point that was grabbed.
-        imgEdit.X = (Control.MousePosition.X - DirectCast(sender, System.Windows.Forms.Label).Location.X)
+        imgEdit.X = (Control.MousePosition.X - lbl.Location.X)
         imgEdit.Y = (Control.MousePosition.Y - lbl.Location.Y)
         For Each l In cls.lstImageEdit
             l.lblTexto.BorderStyle = Nothing
@@ -254,7 +254,7 @@ Public Class FrmImgEdit
     End Sub
 
     Private Sub btnUrl_Click(sender As Object, e As EventArgs) Handles btnUrl.Click
-        Dim f As New FrmIngresar("Ingrese la URL", "URL", IIf(cls.Foto.getAdicional("url_foto") = "", "www.", cls.Foto.getAdicional("url_foto")), "S"c, 0D, True, True)
+        Dim f As New FrmIngresar("Ingrese la URL", "URL", IIf(cls.Foto.getAdicional("url_foto") = "", "www.", cls.Foto.getAdicional("url_foto")), "S"c, 0, True, True)
         modEstilos.ClsEstilo.AplicarEstilo(f, modEntities.ClsVariablesSesion.Instancia)
         If f.ShowDialog = DialogResult.OK Then
             cls.Foto.setAdicional("url_foto", f.Tag)

@@ -27,8 +27,7 @@ Public Class FrmImportacionMasivaPDF
     End Sub
 
     Private Sub FrmImportacionMasivaPDF_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim _FormRef As Form = Me
-        ClsEstilo.AplicarEstilo(_FormRef, ClsVariablesSesion.Instancia)
+        ClsEstilo.AplicarEstilo(Me, ClsVariablesSesion.Instancia)
         ClsEstilo.AplicarPropiedad(lblCantFotos, "Forecolor", "ColorResaltado")
         ' Only the designer columns are shown, bound through their DataPropertyName.
         dgvFotos.AutoGenerateColumns = False
