@@ -15,10 +15,12 @@ Public Class PlantillasWebTests
         Return sl
     End Function
 
-    ''' <summary>The columns of img where rows desde to desde + 40 hold red (text drawn in red).</summary>
-    Private Shared Function ColumnasRojas(img As Bitmap, desde As Integer) As List(Of Integer)
-        Return Enumerable.Range(0, img.Width).Where(Function(x) Enumerable.Range(desde, 40).Any(Function(y) img.GetPixel(x, y).R > 200 AndAlso img.GetPixel(x, y).G < 80)).ToList
+    ''' <summary>The columns of img where rows desde to desde + 40 hold a pixel of the text's colour (tinta).</summary>
+    Private Shared Function ColumnasConTinta(img As Bitmap, desde As Integer, tinta As Func(Of Color, Boolean)) As List(Of Integer)
+        Return Enumerable.Range(0, img.Width).Where(Function(x) Enumerable.Range(desde, 40).Any(Function(y) tinta(img.GetPixel(x, y)))).ToList
     End Function
+    ''' <summary>Text drawn in red.</summary>
+    Private Shared ReadOnly Rojo As Func(Of Color, Boolean) = Function(c) c.R > 200 AndAlso c.G < 80
 
     <Fact>
     Public Sub EditorDePlantilla()
@@ -77,7 +79,7 @@ Public Class PlantillasWebTests
                 Dim pic = CType(Campo(frm, "_picImagen"), PictureBox), x = lbl.Left + 4
                 Using pantalla As New Bitmap(pic.Width, pic.Height), g = Graphics.FromImage(pantalla)
                     g.CopyFromScreen(pic.PointToScreen(Point.Empty), Point.Empty, pic.Size)
-                    Dim rojas = ColumnasRojas(pantalla, lbl.Top + 1)
+                    Dim rojas = ColumnasConTinta(pantalla, lbl.Top + 1, Rojo)
                     Assert.True(rojas.Count > 20 AndAlso rojas.Min >= x - 2, String.Join(",", rojas))
                 End Using
                 preview.PerformClick()
@@ -141,7 +143,7 @@ Public Class PlantillasWebTests
             Dim j = JsonConvert.DeserializeObject(Of List(Of jsonImg))(f.json)
             j(0).alienacion = CStr(CInt(alineacion))
             f.json = JsonConvert.SerializeObject(j)
-            Dim rojas = ColumnasRojas(CType(New ClsImgEdit().getImagenSinVariables(f, sl), Bitmap), 50)
+            Dim rojas = ColumnasConTinta(CType(New ClsImgEdit().getImagenSinVariables(f, sl), Bitmap), 50, Rojo)
             Assert.True(rojas.Count > 20 AndAlso If(alineacion = ContentAlignment.BottomLeft, rojas.Min >= 148, rojas.Max <= 152), alineacion & ": " & String.Join(",", rojas))
         Next
         ' A variable that is not of the greeting's category gives no picture.
@@ -154,8 +156,7 @@ Public Class PlantillasWebTests
         Dim muestra As New foto With {.id = 1}, linea As New salutacion_linea With {.id = 1}
         muestra.Refresh()
         linea.Refresh()
-        Dim dibujo = CType(New ClsImgEdit().getImagenSinVariables(muestra, linea), Bitmap)
-        Dim negras = Enumerable.Range(0, dibujo.Width).Where(Function(x) Enumerable.Range(20, 30).Any(Function(y) dibujo.GetPixel(x, y).GetBrightness < 0.3)).ToList
+        Dim negras = ColumnasConTinta(CType(New ClsImgEdit().getImagenSinVariables(muestra, linea), Bitmap), 20, Function(c) c.GetBrightness < 0.3)
         Assert.True(negras.Count > 80 AndAlso negras.Min >= 18, String.Join(",", negras))
     End Sub
 
